@@ -126,6 +126,7 @@ Public Class CustomGalmeVioDecoderRX            'This class houses the main code
                                             DataByte = 0
                                         ElseIf (DeltaT >= 0.002) And (DeltaT <= 0.003) Then
                                             LeadSample = FindNextEdge(LeadSample, Mask, 1)
+                                            If LeadSample < 0 Then Exit For
                                             WriteEntry(CustomWriter, Sample, LeadSample, "Repeat")
                                             Sample = LeadSample
                                         Else
@@ -228,6 +229,7 @@ Public Class CustomGalmeVioDecoderRX            'This class houses the main code
                                 'Found the Lead Code of 1 - Synchronize and decode the data
                                 OneCount = OneCount + 1
                                 tBitEnd = FindNextEdge(tBit, Mask, 1)
+                                If tBitEnd < 0 Then Exit For
                                 ' Short and long intervals both add to OneCount, but only a short
                                 ' one can switch to decoding, and only once the count reaches
                                 ' five. Any other interval resets the count.
@@ -267,6 +269,7 @@ Public Class CustomGalmeVioDecoderRX            'This class houses the main code
                             If (DeltaT >= 0.000004) And (DeltaT <= 0.000011) Then
                                 'Found the One
                                 tBitEnd = FindNextEdge(tBit, Mask, 1)
+                                If tBitEnd < 0 Then Exit For
                                 'here we evaluate to see if this is a 1 or not.  If not, then we assume it is a 0...
                                 'However, if last time was a 1, need to skip half a bit time down the road...
                                 'Since these are 0's and 1's, where's the high order bit?
