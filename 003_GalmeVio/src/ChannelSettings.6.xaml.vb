@@ -4,58 +4,6 @@ Imports System.Windows.Controls
 Partial Public Class ChannelSettings
     Inherits System.Windows.Window
 
-    Friend WithEvents PPOn As System.Windows.Controls.CheckBox
-
-    Friend WithEvents PPBrowse As System.Windows.Controls.Button
-
-    Friend WithEvents PPEdit As System.Windows.Controls.Button
-
-    Friend WithEvents PPDefFile As System.Windows.Controls.TextBox
-
-    Friend WithEvents Button2 As System.Windows.Controls.Button
-
-    Friend WithEvents SSL1 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL2 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL3 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL4 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL5 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL6 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL7 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL8 As System.Windows.Controls.Label
-
-    Friend WithEvents SSL9 As System.Windows.Controls.Label
-
-    Friend WithEvents SSLA As System.Windows.Controls.Label
-
-    Friend WithEvents SignalLabelB As System.Windows.Controls.Label
-
-    Friend WithEvents SignalLabelC As System.Windows.Controls.Label
-
-    Friend WithEvents SignalLabelD As System.Windows.Controls.Label
-
-    Friend WithEvents SSLE As System.Windows.Controls.Label
-
-    Friend WithEvents SignalLabelF As System.Windows.Controls.Label
-
-    Friend WithEvents SignalToggle1 As System.Windows.Controls.CheckBox
-
-    Friend WithEvents SignalToggle2 As System.Windows.Controls.CheckBox
-
-    Friend WithEvents SignalToggle3 As System.Windows.Controls.CheckBox
-
-    Friend WithEvents SignalToggle4 As System.Windows.Controls.CheckBox
-
-    Friend WithEvents SignalToggle5 As System.Windows.Controls.CheckBox
-
-    Friend WithEvents SignalToggle6 As System.Windows.Controls.CheckBox
-
     ''' <summary>
     ''' Bus tabs that decode packets enable the packet-definition controls. NoBus, CustomBus and the
     ''' pattern search tab disable them. The state follows whichever tab last got focus.
