@@ -1393,7 +1393,7 @@ Public Module Acquire
         Form1.Status.Background = Windows.Media.Brushes.Transparent ' Gets rid of the red on the initial press
         Form1.Status.Content = "Ready"
         If Timer4.Enabled = False Then
-            TimsMoveFocus()
+            VelvovexMoveFocus()
         End If
         Form1.Command24.IsEnabled = True
         Form1.Command22.IsEnabled = True

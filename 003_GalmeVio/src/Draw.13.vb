@@ -559,7 +559,7 @@ Partial Module Draw
 
 
         ' The whole overview layer is added at 0.7 opacity.
-        FinishDrawing(Form1.Overview.Children, 0.7)
+        FinishDrawing(Form1.Overview.Children, 0.7, Nothing)
     End Sub
     ''' <summary>
     ''' Labels the cursor lines above the waveforms, then draws the lines on every wave in use.
@@ -599,7 +599,7 @@ Partial Module Draw
         ScreenText.Color = Colors.White
         ScreenText.Freeze()
 
-        FinishDrawing(Form1.XWindow.Children, 1)
+        FinishDrawing(Form1.XWindow.Children, 1, ScreenText)
 
         ScreenText = Nothing
 
@@ -680,7 +680,7 @@ Partial Module Draw
         End If
 
 
-        FinishDrawingWaveLeave(dWave, 1)
+        FinishDrawingWaveLeave(dWave, 1, Nothing)
     End Sub
     ''' <summary>
     ''' At 200 MHz only signals 0 to 7 are available, at 300 and 400 MHz only 0 to 5; at any other

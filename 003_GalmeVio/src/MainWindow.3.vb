@@ -436,7 +436,7 @@ L0:
             If SavedVariable.FilterOn(MyFilter) = True Then
                 NextPacket = NextMatch(MyFilter, HighlightedPacket, SavedVariable.FilterLabel1(MyFilter), SavedVariable.FilterValue1(MyFilter), SavedVariable.FilterOp1(MyFilter), SavedVariable.FilterLabel2(MyFilter), SavedVariable.FilterValue2(MyFilter), SavedVariable.FilterOp2(MyFilter), SavedVariable.FilterLabel3(MyFilter), SavedVariable.FilterValue3(MyFilter), SavedVariable.FilterOp3(MyFilter), SavedVariable.FilterLabel4(MyFilter), SavedVariable.FilterValue4(MyFilter), SavedVariable.FilterOp4(MyFilter), SavedVariable.FilterOperator(MyFilter))
             Else
-                NextPacket = NextMatch(MyFilter, HighlightedPacket)
+                NextPacket = NextMatch(MyFilter, HighlightedPacket, "", "", 0, "", "", 0, "", "", 0, "", "", 0, 0)
             End If
 
         Else
@@ -447,7 +447,7 @@ L0:
                 NextPacket = PreviousMatch(MyFilter, HighlightedPacket, SavedVariable.FilterLabel1(MyFilter), SavedVariable.FilterValue1(MyFilter), SavedVariable.FilterOp1(MyFilter), SavedVariable.FilterLabel2(MyFilter), SavedVariable.FilterValue2(MyFilter), SavedVariable.FilterOp2(MyFilter), SavedVariable.FilterLabel3(MyFilter), SavedVariable.FilterValue3(MyFilter), SavedVariable.FilterOp3(MyFilter), SavedVariable.FilterLabel4(MyFilter), SavedVariable.FilterValue4(MyFilter), SavedVariable.FilterOp4(MyFilter), SavedVariable.FilterOperator(MyFilter))
 
             Else
-                NextPacket = PreviousMatch(MyFilter, HighlightedPacket)
+                NextPacket = PreviousMatch(MyFilter, HighlightedPacket, "", "", 0, "", "", 0, "", "", 0, "", "", 0, 0)
             End If
 
         End If

@@ -9,7 +9,7 @@ Partial Module Utils
         Dim ch As Integer
         ' The title changes before the file is opened, so it shows the new name even when the save
         ' fails.
-        Form1.Title = "GalmeVio - " + ParsePath(Filename)
+        Form1.Title = "GalmeVio - " + ParsePath(Filename, 0)
         ' Any runtime error from here on, whether in opening, in any WriteLine or in
         ' AppendSampleData, jumps to error_h and makes the method return False.
         On Error GoTo error_h

@@ -2,8 +2,6 @@ Imports System.Windows.Forms
 
 Partial Module Utils
 
-    Private Const SND_VALID As Integer = 31
-
 
 #Region "File Save Menu Subroutines"
 

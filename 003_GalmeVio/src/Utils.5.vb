@@ -1,6 +1,6 @@
 Partial Module Utils
     Public Function ReadFile(ByRef Filename As String) As Boolean
-        Form1.Title = "GalmeVio - " + ParsePath(Filename)
+        Form1.Title = "GalmeVio - " + ParsePath(Filename, 0)
         On Error GoTo Error1
         FileOpen(1, Filename, OpenMode.Input)
         On Error GoTo RetErr

@@ -12,8 +12,6 @@ Imports System.Runtime.Serialization
 Imports System.Runtime.Serialization.Formatters
 Partial Module Utils
 
-	Private Const SND_NOSTOP As Integer = 16
-	Private Const SND_VALID As Integer = 31
 	
 	Function TimeValue_Renamed(ByRef Sample As Long) As Double
 		Dim TimeValue As Double

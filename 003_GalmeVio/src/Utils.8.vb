@@ -198,7 +198,7 @@ Partial Module Utils
         MaxPackets = 800000000
         cp = 0
         For PacketNum = 0 To MaxPackets - 1
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             If (SavedVariable.FilterOn(Index) = True) Then
                 cp = NextMatch(Index, cp, SavedVariable.FilterLabel1(Index), SavedVariable.FilterValue1(Index), SavedVariable.FilterOp1(Index), SavedVariable.FilterLabel2(Index), SavedVariable.FilterValue2(Index), SavedVariable.FilterOp2(Index), SavedVariable.FilterLabel3(Index), SavedVariable.FilterValue3(Index), SavedVariable.FilterOp3(Index), SavedVariable.FilterLabel4(Index), SavedVariable.FilterValue4(Index), SavedVariable.FilterOp4(Index), SavedVariable.FilterOperator(Index))
             Else
