@@ -37,6 +37,9 @@ Partial Public Class SplashScreen
         Next
 
 
+        ' The waveline controls exist before anything arranges the screen.
+        Draw.CreateControls()
+
         Try
 
             mystr = "Before LAInit"
@@ -63,10 +66,20 @@ Partial Public Class SplashScreen
         End If
         mystr = "Showing tForm"
         Log(mystr)
+        ' Loaded stops Timer1 to Timer6, so the pod hot-plug timer starts after it.
+        AddHandler tForm.Loaded, Sub() Acquire.Timer2.Enabled = True
         tForm.Show()
         ' Set before DrawWaves, which runs only after the main window is shown.
         Globals.ClearNext = True
         Call DrawWaves()
+        ' The command line, the live pod monitor, the memory readout and the zoom and navigation
+        ' countdowns run from here on.
+        Acquire.ScriptingTimer.Enabled = True
+        Acquire.BackgroundTimer.Enabled = True
+        Acquire.Timer10.Interval = 1000
+        Acquire.Timer10.Enabled = True
+        Acquire.TimerScrollScale.Enabled = True
+        Acquire.TimerDisplayDetails.Enabled = True
         Me.Hide()
     End Sub
 

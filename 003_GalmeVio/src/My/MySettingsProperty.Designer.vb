@@ -10,9 +10,9 @@ Namespace My
     Friend Module MySettingsProperty
 
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
-        Friend ReadOnly Property Settings() As Global.GalmeVio.Settings
+        Friend ReadOnly Property Settings() As Global.GalmeVio.My.MySettings
             Get
-                Return Global.GalmeVio.Settings.Default
+                Return Global.GalmeVio.My.MySettings.Default
             End Get
         End Property
     End Module
