@@ -162,7 +162,7 @@ Public Module Acquire
         If DemoMode = True Then
             Exit Sub
         End If
-        If Form1.FenvaVikRXExpander.IsExpanded = False Then
+        If Form1.USBeeRXExpander.IsExpanded = False Then
             Exit Sub
 
         End If
