@@ -43,6 +43,8 @@ Module Init
         ' The pod this program drives (DrawWavesCore draws for it), now ready for analog drawing.
         SavedVariable.FenvaVikType = 9
         SavedVariable.Initialized = True
+        ' The first pod found is the one the licence is registered to (ConvertPodIDToRegistrationKey).
+        USBeePodID = DevData(0)
         DeviceCount = Devs
         DemoMode = False
         InitializedFlag = True
