@@ -344,12 +344,12 @@ Partial Module Draw
         Globals.SavedVariable.CH2ScaleSlope = Val(Globals.AnalogSettings.CH2ScaleText.Text)
         Globals.SavedVariable.CH1ScaleOffset = Val(Globals.AnalogSettings.CH1OffsetText.Text)
         Globals.SavedVariable.CH2ScaleOffset = Val(Globals.AnalogSettings.CH2OffsetText.Text)
-        Globals.AnalogSettings.CH11.Text = "-6V = " & AnalogChannelValue(-6, 1)
-        Globals.AnalogSettings.CH12.Text = "  0V = " & AnalogChannelValue(0, 1)
-        Globals.AnalogSettings.CH13.Text = "+6V = " & AnalogChannelValue(6, 1)
-        Globals.AnalogSettings.CH21.Text = "-6V = " & AnalogChannelValue(-6, 2)
-        Globals.AnalogSettings.CH22.Text = "  0V = " & AnalogChannelValue(0, 2)
-        Globals.AnalogSettings.CH23.Text = "+6V = " & AnalogChannelValue(6, 2)
+        Globals.AnalogSettings.CH1LowLegend.Text = "-6V = " & AnalogChannelValue(-6, 1)
+        Globals.AnalogSettings.CH1ZeroLegend.Text = "  0V = " & AnalogChannelValue(0, 1)
+        Globals.AnalogSettings.CH1HighLegend.Text = "+6V = " & AnalogChannelValue(6, 1)
+        Globals.AnalogSettings.CH2LowLegend.Text = "-6V = " & AnalogChannelValue(-6, 2)
+        Globals.AnalogSettings.CH2ZeroLegend.Text = "  0V = " & AnalogChannelValue(0, 2)
+        Globals.AnalogSettings.CH2HighLegend.Text = "+6V = " & AnalogChannelValue(6, 2)
 
     End Sub
 
