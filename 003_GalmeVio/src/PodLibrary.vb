@@ -134,8 +134,8 @@ Partial Module Globals
     ''' Fills the per-pixel buffers of the 16 digital channels and the analog low/high buffers for
     ''' Width pixels from StartSample, Scale samples a pixel.
     ''' </summary>
-    <System.Runtime.InteropServices.DllImport("usbeerxste.dll", EntryPoint:="?ScaleDataToScreenRX@@YGJJPAE0000000000000000000_JJNJ@Z", ExactSpelling:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True)> _
-    Public Function ScaleDataToScreenRX(ByVal Buffer As Integer, ByRef D0 As Byte, ByRef D1 As Byte, ByRef D2 As Byte, ByRef D3 As Byte, ByRef D4 As Byte, ByRef D5 As Byte, ByRef D6 As Byte, ByRef D7 As Byte, ByRef D8 As Byte, ByRef D9 As Byte, ByRef D10 As Byte, ByRef D11 As Byte, ByRef D12 As Byte, ByRef D13 As Byte, ByRef D14 As Byte, ByRef D15 As Byte, ByRef A1L As Byte, ByRef A1H As Byte, ByRef A2L As Byte, ByRef A2H As Byte, ByVal StartSample As Long, ByVal Width As Integer, ByVal Scale As Double, ByVal ClearNext As Integer) As Integer
+    <System.Runtime.InteropServices.DllImport("usbeerxste.dll", EntryPoint:="?ScaleDataToScreenRX@@YGJJPAE000000000000000PAF111_JJNJ@Z", ExactSpelling:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True)> _
+    Public Function ScaleDataToScreenRX(ByVal Buffer As Integer, ByRef D0 As Byte, ByRef D1 As Byte, ByRef D2 As Byte, ByRef D3 As Byte, ByRef D4 As Byte, ByRef D5 As Byte, ByRef D6 As Byte, ByRef D7 As Byte, ByRef D8 As Byte, ByRef D9 As Byte, ByRef D10 As Byte, ByRef D11 As Byte, ByRef D12 As Byte, ByRef D13 As Byte, ByRef D14 As Byte, ByRef D15 As Byte, ByRef A1L As Short, ByRef A1H As Short, ByRef A2L As Short, ByRef A2H As Short, ByVal StartSample As Long, ByVal Width As Integer, ByVal Scale As Double, ByVal ClearNext As Integer) As Integer
     End Function
 
     ''' <summary>
