@@ -359,6 +359,17 @@ Partial Module Utils
 End Module
 
 ''' <summary>
+''' My.Application.Info (the program's folder, version, ...) for this WPF program.
+''' </summary>
+Partial Class Application
+    Friend ReadOnly Property Info() As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
+        Get
+            Return New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(System.Reflection.Assembly.GetExecutingAssembly())
+        End Get
+    End Property
+End Class
+
+''' <summary>
 ''' Bus type numbers as SavedVariable.BusType holds them.
 ''' </summary>
 Public Class BusClass

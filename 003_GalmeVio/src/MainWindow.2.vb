@@ -434,7 +434,7 @@ Partial Public Class MainWindow
         Dim verb As String
         verb = "open"
         Dim filename As String
-        filename = System.Windows.Forms.Application.StartupPath & "\usbeerxsuitemanual.pdf"
+        filename = My.Application.Info.DirectoryPath & "\usbeerxsuitemanual.pdf"
         Dim arguments As String
         arguments = 0
 
