@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' Runs the custom decoder the way the main program's DecodeCustomThread does, then prints the
 ''' entries of its output file as ReadDecodeFileIntoList reads them.

@@ -3,16 +3,6 @@
 ' their content and documents (a dock site, split panels, tool window containers, a workspace with
 ' a simple MDI host that shows documents maximized, tiled or cascaded). There is no docking engine:
 ' nothing is dragged, floated, docked or auto-hidden.
-Imports System.Collections.Generic
-Imports System.Collections.ObjectModel
-Imports System.Collections.Specialized
-Imports System.Windows
-Imports System.Windows.Controls
-Imports System.Windows.Controls.Primitives
-Imports System.Windows.Input
-Imports System.Windows.Markup
-Imports System.Windows.Media
-
 <Assembly: XmlnsDefinition("http://schemas.actiprosoftware.com/winfx/xaml/docking", "ActiproSoftware.Windows.Controls.Docking")>
 <Assembly: ThemeInfo(ResourceDictionaryLocation.None, ResourceDictionaryLocation.SourceAssembly)>
 

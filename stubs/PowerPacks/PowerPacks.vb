@@ -1,10 +1,6 @@
 ' Stand-in for the outside WinForms shapes library that 003 (GalmeVio) uses in FilterWindow and
 ' SearchWindow, which can't be had here. It holds only what their designer files use: a container
 ' control that draws its shapes, and line shapes.
-Imports System.Collections.Generic
-Imports System.Drawing
-Imports System.Windows.Forms
-
 ''' <summary>A shape that a ShapeContainer draws.</summary>
 Public MustInherit Class Shape
     Public Property Name As String

@@ -1,7 +1,3 @@
-Imports System.IO
-Imports System.Threading.Tasks
-Imports Xunit
-
 ' The decoder reads its capture through the pod library's stand-in, which takes the file from
 ' POD_SAMPLE_FILE; the tests share that variable, so they run one at a time in this collection.
 <Collection("POD_SAMPLE_FILE")>
