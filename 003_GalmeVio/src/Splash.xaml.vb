@@ -39,6 +39,8 @@ Partial Public Class SplashScreen
 
         ' The waveline controls exist before anything arranges the screen.
         Draw.CreateControls()
+        ' Every waveline's two decode lists exist before a capture or file is decoded into them.
+        Decode.InitDecodeLists()
 
         Try
 
