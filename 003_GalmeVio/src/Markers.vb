@@ -625,8 +625,13 @@ Module Markers
                         ' 8.
                         VBits(0) = (2 ^ SavedVariable.WaveSignals(WaveNumber))
                         VBits(1) = (tf2 And (2 ^ SavedVariable.WaveSignals(WaveNumber)))
+                        ' The edge before the marker, the edge after it and the next one after that, as
+                        ' InstaMeasure finds them: width is T1L to T2L, period T1L to T3L.
+                        T1L = FindNextEdge(tf1, VBits(0), 0)
+                        T2L = FindNextEdge(tf1, VBits(0), 1)
                         Difference = Math.Abs(T1L - T2L)
                         VBits(1) = (To1 And (2 ^ SavedVariable.WaveSignals(WaveNumber)))
+                        T3L = FindNextEdge(T2L, VBits(0), 1)
                         fWidth = Math.Abs(T1L - T3L)
 
                         If (fWidth <> 0) Then
