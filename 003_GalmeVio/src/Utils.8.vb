@@ -196,7 +196,8 @@ Partial Module Utils
         Print(1, "{\*\generator Msftedit 5.41.21.2509;}\viewkind4\uc1\pard\lang9\f0\fs16\par")
         e = 2000000000
         MaxPackets = 800000000
-        cp = 0
+        ' NextMatch searches from the packet after the one it is given, so -1 starts at packet 0.
+        cp = -1
         For PacketNum = 0 To MaxPackets - 1
             System.Windows.Forms.Application.DoEvents()
             If (SavedVariable.FilterOn(Index) = True) Then

@@ -168,7 +168,8 @@ Partial Module Utils
         ' There is effectively no packet limit here. The loop ends when NextMatch returns -1.
         packetcount = 800000000
         Dim startpacket As Integer
-        startpacket = 0
+        ' NextMatch searches from the packet after the one it is given, so -1 starts at packet 0.
+        startpacket = -1
 
         ' filter parameters
         Dim startsample As Integer
