@@ -464,7 +464,7 @@ Partial Public Class MainWindow
             TimeMenu.Content = "Minimum Capture Time: " + Str(SizeAtSliderTick(SizeScroll.Value) / RateAtSliderTick(SpeedScroll.Value)) + " seconds"
         End If
         SavedVariable.SizeScrollValue = SizeScroll.Value
-        If SavedVariable.USBeeType = 9 Then
+        If SavedVariable.FenvaVikType = 9 Then
             ' Only type 9 takes its sample count from here, in units of 1024 x 1024. For example,
             ' a slider size of 4 gives 4,194,304 samples.
             SavedVariable.NumberOfSamplesToCapture = SizeAtSliderTick(SizeScroll.Value) * CInt(&H400) * CInt(&H400)

@@ -18,7 +18,6 @@
     Public Captured As Boolean
     Public Initialized As Boolean
     Public FenvaVikType As Integer
-    Public USBeeType As Integer
     Public CompressionOn As Boolean
     Public ExternalClockingOn As Boolean
     Public GateOn As Boolean
