@@ -377,8 +377,8 @@
     ''' colours and pod names, which nothing else sets; the values ReadData gives arrays a file
     ''' lacks (scopes at 1 V/div, positions 0, no custom parameters) and hex for a bus with no
     ''' number format; analog scaling at 1 V per volt; no trigger on any line; no range, marked
-    ''' packet or X/Y cursor yet; the 20 V capture range ReadData and ReadFile use; and the rate of
-    ''' the speed slider's first tick.
+    ''' packet or X/Y cursor yet; the 20 V capture range ReadData and ReadFile use, also as the range
+    ''' EndCapture gives each new capture; and the rate of the speed slider's first tick.
     ''' </summary>
     Public Sub New()
         Dim i As Integer
@@ -410,6 +410,8 @@
         CH2Units = "V"
         VoltageCapturedRange_CH1 = 20
         VoltageCapturedRange_CH2 = 20
+        VoltageCaptureRange_CH1 = 20
+        VoltageCaptureRange_CH2 = 20
         Rate_Renamed = RateIndexAtSliderTick(SpeedScrollValue)
 
         For i = 0 To 9
