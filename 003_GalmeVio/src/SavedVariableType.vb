@@ -378,7 +378,8 @@
     ''' lacks (scopes at 1 V/div, positions 0, no custom parameters) and hex for a bus with no
     ''' number format; analog scaling at 1 V per volt; no trigger on any line; no range, marked
     ''' packet or X/Y cursor yet; the 20 V capture range ReadData and ReadFile use, also as the range
-    ''' EndCapture gives each new capture; and the rate of the speed slider's first tick.
+    ''' EndCapture gives each new capture; and the rate and capture size of the speed and size
+    ''' sliders' first ticks, as their handlers set them.
     ''' </summary>
     Public Sub New()
         Dim i As Integer
@@ -413,6 +414,7 @@
         VoltageCaptureRange_CH1 = 20
         VoltageCaptureRange_CH2 = 20
         Rate_Renamed = RateIndexAtSliderTick(SpeedScrollValue)
+        NumberOfSamplesToCapture = SizeAtSliderTick(SizeScrollValue) * CInt(&H400) * CInt(&H400)
 
         For i = 0 To 9
             HWaveStart(i) = -1
