@@ -26,6 +26,8 @@ Module DecoderExample
         DecodeObject.DecodeCustom(OutFile, Count - 1, CInt(Args(1)), Args(2))
 
         If Not File.Exists(OutFile) Then Return 1
+        ' A decode that fails ends quietly but leaves its output open (and empty): nothing to print.
+        If New FileInfo(OutFile).Length = 0 Then Return 0
         Using Reader As New BinaryReader(File.OpenRead(OutFile))
             While Reader.BaseStream.Position < Reader.BaseStream.Length
                 Dim StartSample As Long = Reader.ReadInt64()
