@@ -76,7 +76,7 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 			Button1.Name = "Button1";
 			Button1.Size = new Size(560, 30);
 			Button1.TabIndex = 1;
-			Button1.Text = "Run USBee RX Toolbuilder Example";
+			Button1.Text = "Run Toolbuilder Example";
 			Button1.UseVisualStyleBackColor = true;
 			AutoScaleDimensions = new SizeF(6f, 13f);
 			AutoScaleMode = AutoScaleMode.Font;
@@ -84,7 +84,7 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 			Controls.Add(Button1);
 			Controls.Add(OutputText);
 			Name = "Form1";
-			Text = "USBee RX Toolbuilder Example";
+			Text = "Toolbuilder Example";
 			ResumeLayout(false);
 			PerformLayout();
 		}
