@@ -456,7 +456,7 @@ Partial Public Class MainWindow
         CropCanvas = New Canvas
         CropCanvas.Width = Form1.Width
         CropCanvas.Height = Form1.ActualHeight
-        CropCanvas.Margin = New Thickness(0, 0, Form1.Width, Form1.ActualHeight)
+        CropCanvas.Margin = New Thickness(0)
         CropCanvas.Background = CType(Brushes.Transparent, Brush)
         CropCanvas.Opacity = 1
         AddHandler CropCanvas.MouseDown, AddressOf Utils.crobPictureBox_MouseDown

@@ -62,7 +62,7 @@ Module Markers
         MoveCanvas = New Canvas
         MoveCanvas.Width = Form1.Width
         MoveCanvas.Height = Form1.ActualHeight
-        MoveCanvas.Margin = New Thickness(0, 0, Form1.Width, Form1.ActualHeight)
+        MoveCanvas.Margin = New Thickness(0)
         MoveCanvas.Background = Brushes.Transparent
         MoveCanvas.Opacity = 1
 
