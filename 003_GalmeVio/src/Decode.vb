@@ -2542,7 +2542,7 @@ returnpoint:
     ''' binary record in the WriteEntry layout, for ReadDecodeFileIntoList. NumberOfSamples is the
     ''' last sample index, as DecodeSearchThread passes it.
     ''' </summary>
-    Public Sub DecodeSearch(ByVal Wave As Integer, ByVal OutFilename As String, ByVal NumberOfSamples As Long, ByVal RateIndex As Byte, ByVal Parameters As String)
+    Public Sub DecodeSearch(ByVal Wave As Integer, ByVal OutFilename As String, ByVal NumberOfSamples As Long, ByVal RateIndex As Integer, ByVal Parameters As String)
         Dim PreviousMatchStart As Long
         Dim MatchCount As Integer
         Dim SampleFrequency As Double
