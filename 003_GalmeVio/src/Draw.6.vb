@@ -185,7 +185,7 @@ Partial Module Draw
 					End If
 
 					Dim ip As Int32
-					ip = Globals.GetPixelMap(index, x)
+					ip = Globals.GetPixelMap(Globals.SavedVariable.WaveSignals(index), x)
 
 
 					' Scans right for a pixel whose map value differs from the one under the
