@@ -566,10 +566,10 @@ Nofile:
     End Function
 
     ''' <summary>
-    ''' Volts is ByRef and is divided in place for a x10 probe. The result is always 0..255. Any
+    ''' Volts is divided for a x10 probe, leaving the caller's value as it is. The result is always 0..255. Any
     ''' exception returns mid-scale 128.
     ''' </summary>
-    Public Function CountGivenVolts(ByRef Volts As Single, Channel As Integer) As Single
+    Public Function CountGivenVolts(ByVal Volts As Single, Channel As Integer) As Single
         Dim ADCCount As Single
         Dim capturedOffset As Single
 
