@@ -1,12 +1,32 @@
 ' Stand-in for the outside USB HID library that 003 (GalmeVio, Proto.vb) uses, which can't be had
-' here. It holds only what Proto.vb uses: the device list type (a field only) and a HID device with
-' an input and an output report. No USB is reached: the device is a plain stand-in for the board,
-' which keeps the last report that sets values (byte 1 nonzero) and sends those bytes back as its
-' input report; a request report (byte 1 zero) changes nothing. Inputs it has no source for (supply,
-' probe inputs, converters, keys) read as 0.
+' here. It holds only what Proto.vb uses: the device list made for a kind of device and looked up by
+' vendor and product ID, the constant for HID, and a HID device with an input and an output report.
+' No USB is reached: a HID list holds one stand-in board under the IDs of the board it stands in
+' for (vendor &H08A9, product &H020A); a lookup with other IDs gives Nothing. The board keeps the
+' last report that sets values (byte 1 nonzero) and sends those bytes back as its input report; a
+' request report (byte 1 zero) changes nothing. Inputs it has no source for (supply, probe inputs,
+' converters, keys) read as 0.
 
-''' <summary>The list of USB devices of a kind; 003 only declares a field of this type.</summary>
+''' <summary>The kinds of device a USBDeviceList is made for.</summary>
+Public Class CyConst
+    Public Const DEVICES_HID As Byte = 1
+End Class
+
+''' <summary>The list of USB devices of a kind, made afresh on each New.</summary>
 Public Class USBDeviceList
+    Private ReadOnly mBoard As CyHidDevice
+
+    Public Sub New(DeviceMask As Byte)
+        If (DeviceMask And CyConst.DEVICES_HID) <> 0 Then mBoard = New CyHidDevice
+    End Sub
+
+    ''' <summary>The device with these vendor and product IDs, or Nothing.</summary>
+    Default Public ReadOnly Property Item(VID As Integer, PID As Integer) As CyHidDevice
+        Get
+            If VID = &H8A9 And PID = &H20A Then Return mBoard
+            Return Nothing
+        End Get
+    End Property
 End Class
 
 ''' <summary>One HID report: byte 0 is the report ID, then the 64 data bytes.</summary>
