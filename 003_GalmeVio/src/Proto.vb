@@ -115,6 +115,14 @@ Module Proto
     Friend WithEvents HIDTimer As New System.Windows.Forms.Timer
 
     Sub InitProtolyzer()
+        Dim PortNum As Integer
+        HidDevices = New USBDeviceList(CyConst.DEVICES_HID)
+        HidDev = HidDevices(&H8A9, &H20A) ' the board, or Nothing when it isn't plugged in
+        PortNum = FindComPort()
+        If PortNum <> -1 Then Form1.ComPortName.Content = "COM" & CStr(PortNum)
+        If HidDev Is Nothing Then Exit Sub
+        DontSendOut = False
+        HIDTimer.Enabled = True
     End Sub
 
     Private Sub HIDTimer_Tick(sender As Object, e As System.EventArgs) Handles HIDTimer.Tick

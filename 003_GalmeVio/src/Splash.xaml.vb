@@ -55,6 +55,8 @@ Partial Public Class SplashScreen
             mystr = "LAInit Exception"
             Log(mystr)
         End Try
+        ' The board panel's HID board, if one is plugged in (ArrangeScreen reads HidDev).
+        Proto.InitProtolyzer()
 
 
         ' A count above 1 means an argument was passed, so the last capture is not reloaded.
