@@ -236,6 +236,9 @@ Partial Module Draw
             AddHandler WaveGraphControl(i).MouseMove, AddressOf GraphMouseMove
             AddHandler WaveGraphControl(i).MouseUp, AddressOf GraphMouseUp
             AddHandler WaveGraphControl(i).MouseWheel, AddressOf GraphMouseWheel
+            ' The lane's persisted and scrolled snapshots, shown inside WaveGraphControl.
+            WavelineImage(i) = New System.Windows.Controls.Image
+            WavelineScrollImage(i) = New System.Windows.Controls.Image
             WaveAddControl(i) = New Label
             AddHandler WaveAddControl(i).MouseDown, AddressOf AddClick
             WaveAddControl(i).ToolTip = "Insert wave line below"
