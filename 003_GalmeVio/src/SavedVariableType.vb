@@ -89,8 +89,9 @@
     Public DigitalHighOn As Boolean
     Public DigitalLowOn As Boolean
 
-    'Signals 0 to 17: the 16 digital signals, then the 2 analog channels
-    Public SigColor(17) As System.Drawing.Color
+    'Signals 0 to 17: the 16 digital signals, then the 2 analog channels; a bus row's colour sits
+    'at its own row index (its WaveSignals), so SigColor runs over every row
+    Public SigColor(32) As System.Drawing.Color
     Public SignalNameOnPod(17) As String
     Public SignalNameAnalogOnPod(2) As String
     Public SignalNameOnScreen(32) As String
@@ -374,12 +375,13 @@
 
     ''' <summary>
     ''' The starting values the program relies on before a file or a dialog sets them: the signal
-    ''' colours and pod names, which nothing else sets; the values ReadData gives arrays a file
-    ''' lacks (scopes at 1 V/div, positions 0, no custom parameters) and hex for a bus with no
-    ''' number format; analog scaling at 1 V per volt; no trigger on any line; no range, marked
-    ''' packet or X/Y cursor yet; the 20 V capture range ReadData and ReadFile use, also as the range
-    ''' EndCapture gives each new capture; and the rate and capture size of the speed and size
-    ''' sliders' first ticks, as their handlers set them.
+    ''' and row colours and pod names, which nothing else sets; the spectrum scale of its knob at
+    ''' rest; a generator frequency and pattern name the control panel can show; the values
+    ''' ReadData gives arrays a file lacks (scopes at 1 V/div, positions 0, no custom parameters)
+    ''' and hex for a bus with no number format; analog scaling at 1 V per volt; no trigger on any
+    ''' line; no range, marked packet or X/Y cursor yet; the 20 V capture range ReadData and
+    ''' ReadFile use, also as the range EndCapture gives each new capture; and the rate and capture
+    ''' size of the speed and size sliders' first ticks, as their handlers set them.
     ''' </summary>
     Public Sub New()
         Dim i As Integer
@@ -391,8 +393,10 @@
             System.Drawing.Color.Yellow, System.Drawing.Color.Cyan}
 
         For i = 0 To 17
-            SigColor(i) = Colors(i)
             SignalNameOnPod(i) = Names(i)
+        Next
+        For i = 0 To 32
+            SigColor(i) = Colors(i Mod 18)
         Next
 
         For i = 0 To 31
@@ -401,6 +405,7 @@
             CustomParameters(i) = ""
             ASCII(i) = 16
             TriggerSetting(i) = -1
+            SpectrumAnalyzerVScale(i) = 1
         Next
         ScopeVoltsPerDiv1 = 1
         ScopeVoltsPerDiv2 = 1
@@ -414,6 +419,9 @@
         VoltageCaptureRange_CH1 = 20
         VoltageCaptureRange_CH2 = 20
         Rate_Renamed = RateIndexAtSliderTick(SpeedScrollValue)
+        ' The analog generator's slider holds the frequency's logarithm; 1000 Hz sets it to 3.
+        AGenFrequency = 1000
+        DGenFilename = ""
         NumberOfSamplesToCapture = SizeAtSliderTick(SizeScrollValue) * CInt(&H400) * CInt(&H400)
 
         For i = 0 To 9
