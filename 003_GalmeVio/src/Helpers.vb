@@ -145,6 +145,7 @@ Partial Module Utils
         EvaluateBusses()
         ArrangeScreen()
         DrawWaves()
+        InitRXControlPanelFromGlobals()
     End Sub
 
     ''' <summary>

@@ -73,6 +73,11 @@ Partial Public Class SplashScreen
         ' Loaded stops Timer1 to Timer6, so the pod hot-plug timer starts after it.
         AddHandler tForm.Loaded, Sub() Acquire.Timer2.Enabled = True
         tForm.Show()
+        ' A session with no last file has no time scale until the zoom knob sets one: set it as the
+        ' knob does (a loaded file's scale stays as it was).
+        Draw.SetHorizontalScale(SavedVariable.KnobValue2)
+        ' The pod control panel shows the session now that the main window is up.
+        RxControlPanel.InitRXControlPanelFromGlobals()
         ' Set before DrawWaves, which runs only after the main window is shown.
         Globals.ClearNext = True
         Call DrawWaves()

@@ -405,6 +405,7 @@ Partial Module Utils
 		ArrangeScreen()
 
 		DrawWaves()
+		InitRXControlPanelFromGlobals()
 
 
 	End Sub
