@@ -835,7 +835,7 @@ Partial Module Draw
             FinishDrawing(buttoncanvas.Children, 1.0, ftextshadow)
 
             WaveTriggerControl(gggg).Content = buttoncanvas
-            WaveTriggerControl(gggg).Padding = New Thickness(-2)
+            WaveTriggerControl(gggg).Padding = New Thickness(0)
             Form1.WaveGrid.Children.Add(WaveTriggerControl(gggg))
 
             ' The trigger button shows on single-signal type 0 rows, and on NAME_CONTROL_WIDTH
@@ -1163,7 +1163,7 @@ Partial Module Draw
 
 
                 WaveSpectrumAuto(gggg).Height = tspaceHeight
-                WaveSpectrumAuto(gggg).Padding = New Thickness(1, -2, 1, 0)
+                WaveSpectrumAuto(gggg).Padding = New Thickness(1, 0, 1, 0)
                 WaveSpectrumAuto(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
                 Form1.WaveGrid.Children.Add(WaveSpectrumAuto(gggg))
@@ -1176,7 +1176,7 @@ Partial Module Draw
 
 
                 WaveSpectrumNormal(gggg).Height = tspaceHeight
-                WaveSpectrumNormal(gggg).Padding = New Thickness(1, -2, 1, 0)
+                WaveSpectrumNormal(gggg).Padding = New Thickness(1, 0, 1, 0)
                 WaveSpectrumNormal(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
                 Form1.WaveGrid.Children.Add(WaveSpectrumNormal(gggg))
@@ -1189,7 +1189,7 @@ Partial Module Draw
 
 
                 WaveSpectrumAverage(gggg).Height = tspaceHeight
-                WaveSpectrumAverage(gggg).Padding = New Thickness(1, -2, 1, 0)
+                WaveSpectrumAverage(gggg).Padding = New Thickness(1, 0, 1, 0)
                 WaveSpectrumAverage(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
                 Form1.WaveGrid.Children.Add(WaveSpectrumAverage(gggg))
@@ -1202,7 +1202,7 @@ Partial Module Draw
 
 
                 WaveSpectrumPeak(gggg).Height = tspaceHeight
-                WaveSpectrumPeak(gggg).Padding = New Thickness(1, -2, 1, 0)
+                WaveSpectrumPeak(gggg).Padding = New Thickness(1, 0, 1, 0)
                 WaveSpectrumPeak(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
                 Form1.WaveGrid.Children.Add(WaveSpectrumPeak(gggg))
@@ -1221,7 +1221,7 @@ Partial Module Draw
 
 
                 WaveSpectrumVolts(gggg).Height = tspaceHeight
-                WaveSpectrumVolts(gggg).Padding = New Thickness(1, -2, 1, 0)
+                WaveSpectrumVolts(gggg).Padding = New Thickness(1, 0, 1, 0)
                 WaveSpectrumVolts(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
                 Form1.WaveGrid.Children.Add(WaveSpectrumVolts(gggg))
@@ -1234,7 +1234,7 @@ Partial Module Draw
 
 
                 WaveSpectrumdB(gggg).Height = tspaceHeight
-                WaveSpectrumdB(gggg).Padding = New Thickness(1, -2, 1, 0)
+                WaveSpectrumdB(gggg).Padding = New Thickness(1, 0, 1, 0)
                 WaveSpectrumdB(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
                 Form1.WaveGrid.Children.Add(WaveSpectrumdB(gggg))
