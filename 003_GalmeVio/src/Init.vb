@@ -70,8 +70,9 @@ Module Init
         SetTitle()
         ClearNext = True
         ' ArrangeScreen leaves at once while no waveline is in use, before it clears the rows and sets
-        ' the controls: the old rows go here, and the controls take the new session's settings (the
-        ' slider handlers set the clock menus and the size and speed labels).
+        ' the controls: the old rows go here, and the controls take the new session's settings. The
+        ' slider handlers set the clock menus and labels when a slider moves; the compression menus
+        ' and size label are set here too, for when neither moves.
         Form1.WaveGrid.Children.Clear()
         Form1.PaintGrid.Children.Clear()
         SetHorizontalScale(SavedVariable.KnobValue2)
