@@ -276,7 +276,28 @@ Partial Module Draw
 
 
     Public Sub PlaceCursorsOnDecodeList()
-
+        ' As DrawAllPackets marks its packets: a cursor's colour goes on the first row whose time
+        ' (its Tag) is at or after the cursor, the row before it being earlier. Marks are redone
+        ' on each call, since the cursor handlers call this on rows already built.
+        Dim PrevRowTime As Long = &H7FFFFFFFFFFFFFFF
+        Dim RowTime As Long
+        For Each Row As Controls.Label In Globals.Form1.DecodeListBox.Children
+            RowTime = CLng(Row.Tag)
+            Row.BorderThickness = New Thickness(0)
+            If PrevRowTime < Globals.SavedVariable.TXCursor And RowTime >= Globals.SavedVariable.TXCursor Then
+                Row.BorderBrush = New SolidColorBrush(Utils.MediaColorFromDrawingColor(Globals.SavedConfig.XCursorColor))
+                Row.BorderThickness = New Thickness(1)
+            End If
+            If PrevRowTime < Globals.SavedVariable.TOCursor And RowTime >= Globals.SavedVariable.TOCursor Then
+                Row.BorderBrush = New SolidColorBrush(Utils.MediaColorFromDrawingColor(Globals.SavedConfig.OCursorColor))
+                Row.BorderThickness = New Thickness(1)
+            End If
+            If PrevRowTime < Globals.SavedVariable.TTrigger And RowTime >= Globals.SavedVariable.TTrigger Then
+                Row.BorderBrush = New SolidColorBrush(Utils.MediaColorFromDrawingColor(Globals.SavedConfig.TriggerColor))
+                Row.BorderThickness = New Thickness(1)
+            End If
+            PrevRowTime = RowTime
+        Next
     End Sub
 
     Public Sub CenterScreenAroundSample(ByRef Sample As Long)
