@@ -391,7 +391,7 @@ Partial Module Utils
 		Form1.Progress.Visibility = Visibility.Visible
 
 
-		If ThouShaltNotStealOrAreDamnedToHellSweetDreams() = True Then SavedVariable.ProFeaturesEnabled = True
+		SavedVariable.ProFeaturesEnabled = ThouShaltNotStealOrAreDamnedToHellSweetDreams()
 
 		Form1.TriggerPositionScroll.Value = SavedVariable.TriggerPositionSetting
 
