@@ -228,19 +228,16 @@ Partial Module Draw
                 NumWavelinesInUse = NumWavelinesInUse + WavelineHeight(cc)
             End If
         Next
-        ' A total of zero units would divide by zero below. Exiting here, before Children.Clear,
-        ' leaves the previous rows on screen.
-        If NumWavelinesInUse = 0 Then
-            Arranging = False
-            Exit Sub
-        End If
-
         LogTime("Children.Clear")
         ' Every row control is detached here so it can be added again below. WPF throws if a
         ' control that already has a parent is added a second time, so this clear must come before
         ' any Children.Add.
         Form1.WaveGrid.Children.Clear()
         Form1.PaintGrid.Children.Clear()
+
+        ' A total of zero units would divide by zero in the row layout below. With no row in use
+        ' the old rows are gone by now, and only the layout is skipped: the controls are still set.
+        If NumWavelinesInUse = 0 Then GoTo Timeline
 
         ' The viewport height is shared out per height unit, and a row of N units gets N times
         ' that. For example, 400 px across 4 units gives 100 px per unit, so an SPI row is 200 px.
@@ -1246,6 +1243,7 @@ Partial Module Draw
         Next
 
 
+Timeline:
         '################ TIMELINE
         LogTime("TIMELINE")
 

@@ -69,25 +69,9 @@ Module Init
         SaveFilename = ""
         SetTitle()
         ClearNext = True
-        ' ArrangeScreen leaves at once while no waveline is in use, before it clears the rows and sets
-        ' the controls: the old rows go here, and the controls take the new session's settings. The
-        ' slider handlers set the clock menus and labels when a slider moves; the compression menus
-        ' and size label are set here too, for when neither moves.
-        Form1.WaveGrid.Children.Clear()
-        Form1.PaintGrid.Children.Clear()
+        ' ArrangeScreen clears the old rows and sets the sliders and menus; the time scale and the
+        ' control panel take the new session's settings here.
         SetHorizontalScale(SavedVariable.KnobValue2)
-        Form1.SpeedScroll.Value = SavedVariable.SpeedScrollValue
-        Form1.SizeScroll.Value = SavedVariable.SizeScrollValue
-        Form1.CompressMenu.IsChecked = SavedVariable.CompressionOn
-        Form1.CompressionOffMenu.IsChecked = Not SavedVariable.CompressionOn
-        Form1.SizePanelLabel.Content = Str(SizeAtSliderTick(Form1.SizeScroll.Value)) & "M samples"
-        Form1.CaptureSettings.Content = Form1.SizePanelLabel.Content & "@" & Form1.SpeedPanelLabel.Content
-        Form1.HFRejectMenu.IsChecked = SavedVariable.HFReject
-        Form1.HFRejectDisabledMenu.IsChecked = Not SavedVariable.HFReject
-        Form1.GateOffMenu.IsChecked = Not SavedVariable.GateOn
-        Form1.GateOnHighMenu.IsChecked = SavedVariable.GateOn And SavedVariable.GateHigh
-        Form1.GateOnLowMenu.IsChecked = SavedVariable.GateOn And Not SavedVariable.GateHigh
-        Acquire.SetLogicThreshold(SavedVariable.DigitalLogicThreshold)
         InitRXControlPanelFromGlobals()
         ArrangeScreen()
         DrawWaves()
