@@ -40,6 +40,14 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
+    ''' A step or drag of the zoom scroll bar turns the zoom knob to the bar's value, and the
+    ''' knob's ValueChanged handler above rescales and redraws.
+    ''' </summary>
+    Private Sub HScroll1_Scroll(ByVal sender As Object, ByVal e As System.Windows.Controls.Primitives.ScrollEventArgs) Handles HScroll1.Scroll
+        Globals.Form1.Knob_Zoom1.SetSector(CInt(Globals.Form1.HScroll1.Value))
+    End Sub
+
+    ''' <summary>
     ''' Shifts the view by the knob value, scaled by TScale, and moves the trigger offset by the
     ''' same amount.
     ''' </summary>
