@@ -289,8 +289,6 @@ Partial Module Utils
         Dim P As System.Windows.Point
         If Not Cropping Then Exit Sub
         P = e.GetPosition(Form1.WholeThing)
-        ' The outline drawn on the last move goes, so only the current one shows.
-        CropCanvas.Children.Clear()
         StartDrawing()
         SetBrushes(System.Windows.Media.Brushes.Black, System.Windows.Media.Brushes.Black, 1)
         DrawRectangle(0, 0, CropCanvas.Width, CropCanvas.ActualHeight)

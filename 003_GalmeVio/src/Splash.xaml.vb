@@ -76,8 +76,8 @@ Partial Public Class SplashScreen
         ' A session with no last file has no time scale until the zoom knob sets one: set it as the
         ' knob does (a loaded file's scale stays as it was).
         Draw.SetHorizontalScale(SavedVariable.KnobValue2)
-        ' The pod control panel shows the session now that the main window is up.
-        RxControlPanel.InitRXControlPanelFromGlobals()
+        ' A loaded file has filled the pod control panel already; a fresh session fills it here.
+        If SaveFilename = "" Then RxControlPanel.InitRXControlPanelFromGlobals()
         ' Set before DrawWaves, which runs only after the main window is shown.
         Globals.ClearNext = True
         Call DrawWaves()
