@@ -12,8 +12,8 @@
  *   frequencies (channels 4-7, rising edges a second) are counted over the whole file.
  * - A capture takes the file's samples (at most the buffer size) in two halves, one for
  *   each CaptureStatusRX poll; it triggers once it has reached the X digital edge set by
- *   SetTriggersRX, or the trigger position (percent of the buffer) when none is set, or at
- *   TriggerNowRX, and runs until it is full and triggered.
+ *   SetTriggersRX, or the trigger position (percent of the buffer) when none is set, and
+ *   runs until it is full and triggered.
  * Every entry returns 1 when done, 0 when there is no pod.
  */
 #include "usbeerxste.h"
@@ -199,21 +199,6 @@ uint32_t CaptureStatusRX(uint8_t *Full, uint8_t *Triggered, uint8_t *Running)
     *Full = filled == capture_size;
     *Triggered = triggered;
     *Running = running;
-    return pod();
-}
-
-uint32_t TriggerNowRX(void)
-{
-    if (running && !triggered) {
-        trigger_at = filled;
-        triggered = 1;
-    }
-    return pod();
-}
-
-uint32_t StopCaptureRX(void)
-{
-    running = 0;
     return pod();
 }
 
