@@ -96,7 +96,8 @@ buildpackets:
         k = 1000
         currentPacketY = 20 * VScroll2 / 12
         x = 2 * VScroll2 / 12
-        packetnum = 0
+        ' NextMatch searches from the packet after the one it is given, so -1 starts at packet 0.
+        packetnum = -1
         TagX = -1
         Index = PacketInformation
 
