@@ -23,13 +23,13 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 		public static extern uint SetSignalsRX(uint mask, uint value);
 
 		[DllImport("usbeerxste.dll", EntryPoint = "?GenerateAnalogWaveformRX@@YGKKEPAE@Z", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
-		public static extern uint GenerateAnalogWaveformRX(uint SamplesPerSecond, byte SamplesPerCycle, ref byte[] samples);
+		public static extern uint GenerateAnalogWaveformRX(uint SamplesPerSecond, byte SamplesPerCycle, byte[] samples);
 
 		[DllImport("usbeerxste.dll", EntryPoint = "?GeneratePWMWaveformRX@@YGKEKE@Z", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
 		public static extern uint GeneratePWMWaveformRX(byte channel, uint samplespersecond, byte dutycycle);
 
 		[DllImport("usbeerxste.dll", EntryPoint = "?LoadDigitalWaveformRX@@YGKKPAE@Z", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
-		public static extern uint LoadDigitalWaveformRX(uint numberofsamples, ref byte[] samples);
+		public static extern uint LoadDigitalWaveformRX(uint numberofsamples, byte[] samples);
 
 		[DllImport("usbeerxste.dll", EntryPoint = "?GenerateDigitalWaveformRX@@YGKEEEEEEEK@Z", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
 		public static extern uint GenerateDigitalWaveformRX(byte channelmask, byte GenerateOn, byte tloop, byte waitT, byte Trising, byte externalclock, byte Crising, uint samplespersecond);
@@ -116,12 +116,12 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 					index++;
 				}
 				while (index <= 128);
-				GenerateAnalogWaveformRX(10000u, 128, ref samples);
+				GenerateAnalogWaveformRX(10000u, 128, samples);
 				PrintOutput("Generating PWM Waveforms on D0 and D1. ");
 				GeneratePWMWaveformRX(0, 1000u, 50);
 				GeneratePWMWaveformRX(1, 20000u, 25);
 				PrintOutput("Generating Digital Waveform on D2 thru D7. ");
-				LoadDigitalWaveformRX(128u, ref samples);
+				LoadDigitalWaveformRX(128u, samples);
 				GenerateDigitalWaveformRX(252, 1, 1, 0, 0, 0, 0, 3000000u);
 				PrintOutput("Reading Edge Counts and Frequencies. ");
 				DisableCountsRX();

@@ -62,11 +62,10 @@ uint32_t GetSignalsRX(uint8_t *digital0to7, uint8_t *digital8toF, uint8_t *analo
     return pod();
 }
 
-/* samples arrives as the module passes a ref byte[]: a pointer to the array's pointer. */
-uint32_t GenerateAnalogWaveformRX(uint32_t SamplesPerSecond, uint8_t SamplesPerCycle, uint8_t **samples)
+uint32_t GenerateAnalogWaveformRX(uint32_t SamplesPerSecond, uint8_t SamplesPerCycle, uint8_t *samples)
 {
     analog_rate = SamplesPerSecond;
-    memcpy(analog_wave, *samples, SamplesPerCycle);
+    memcpy(analog_wave, samples, SamplesPerCycle);
     return pod();
 }
 
@@ -79,12 +78,12 @@ uint32_t GeneratePWMWaveformRX(uint8_t channel, uint32_t samplespersecond, uint8
     return pod();
 }
 
-uint32_t LoadDigitalWaveformRX(uint32_t numberofsamples, uint8_t **samples)
+uint32_t LoadDigitalWaveformRX(uint32_t numberofsamples, uint8_t *samples)
 {
     uint8_t *copy = malloc(numberofsamples ? numberofsamples : 1);
     if (!copy)
         return 0;
-    memcpy(copy, *samples, numberofsamples);
+    memcpy(copy, samples, numberofsamples);
     free(digital_wave);
     digital_wave = copy;
     digital_count = numberofsamples;
