@@ -104,8 +104,6 @@ Partial Public Class Knob_VDivCH1
 
     Public Function SnapAngleToSector(ByVal tAngle As Double) As Integer
 
-        Dim iLastSector As Double = Sector
-
         Dim DEG_PER_SECTOR As Double = 360 / (NumberOfSectors)
         ' Int floors, so adding 0.5 rounds to the nearest sector, for example -30/22.5 + 0.5 =
         ' -0.83, giving sector -1 at -22.5 degrees.
@@ -117,7 +115,7 @@ Partial Public Class Knob_VDivCH1
 
             ' Past either stop the previous sector is kept, so dragging beyond the end holds the
             ' dial there.
-            Return CType(iLastSector, Integer)
+            Return Sector
         Else
             Return tSector
         End If

@@ -173,7 +173,7 @@ Partial Public Class Knob_OffsetCH1
         ' Stops the wheel from also scrolling a parent.
         e.Handled = True
         ' One standard wheel notch (Delta 120) turns the dial 45 degrees.
-        Dim NeedleMovement As Double = e.Delta / 120.0
+        Dim NeedleMovement As Double = e.Delta / Mouse.MouseWheelDeltaForOneLine
         NeedleMovement *= 45.0
         Dim Angle As Double = FixAngle(Me.Angle + NeedleMovement)
 

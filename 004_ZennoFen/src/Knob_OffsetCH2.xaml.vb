@@ -55,7 +55,7 @@ Public Class Knob_OffsetCH2
             pAngle = Angle
             Me.StopAnimating()
         Else
-            pAngle += tempAngle * 0.5F
+            pAngle += tempAngle * 0.5
         End If
 
         pAngle = FixAngle(pAngle)
@@ -194,7 +194,7 @@ Public Class Knob_OffsetCH2
         e.Handled = True
         Dim tDeg As Double
         ' One wheel notch of 120 turns 45 degrees.
-        tDeg = e.Delta / 120
+        tDeg = e.Delta / Mouse.MouseWheelDeltaForOneLine
         tDeg = tDeg * 45
 
         Dim nangle As Double

@@ -287,7 +287,7 @@ Partial Public Class Knob_OffsetSpectrum
     Private Sub PART_Background_MouseWheel(sender As Object, e As MouseWheelEventArgs) Handles PART_Background.MouseWheel
         ' Marked handled so the wheel does not also scroll a parent.
         e.Handled = True
-        Dim delta As Double = e.Delta / 120
+        Dim delta As Double = e.Delta / Mouse.MouseWheelDeltaForOneLine
         ' One standard wheel notch (Delta 120) turns 45 degrees, an eighth of a turn. A Delta of
         ' 240 turns 90.
         delta = delta * (360 / 8)

@@ -179,7 +179,7 @@ Public Class Knob_Pan
     Private Sub PART_Background_MouseWheel(sender As Object, e As MouseWheelEventArgs) Handles PART_Background.MouseWheel
         Dim tDegreeDelta As Double
         ' One standard notch (Delta 120) turns 45 degrees.
-        tDegreeDelta = e.Delta / 120
+        tDegreeDelta = e.Delta / Mouse.MouseWheelDeltaForOneLine
         tDegreeDelta *= 45
         Dim tMouseAngle As Double
         tMouseAngle = FixAngle(Angle + tDegreeDelta)

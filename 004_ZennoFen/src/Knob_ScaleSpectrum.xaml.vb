@@ -101,7 +101,6 @@ Partial Public Class Knob_ScaleSpectrum
     End Function
     '------------------------------------------------------------------------------------------------------------------
     Public Function SnapAngleToSector(ByVal tAngle As Double) As Integer
-        Dim oAngle As Double = Sector
         Dim AnglePerSector As Double = 360 / NumberOfSectors
         ' Int floors, so adding 0.5 rounds to the nearest sector, negatives included: -10° gives
         ' -1.63+0.5, then -2, which is -12.27°.
@@ -110,7 +109,7 @@ Partial Public Class Knob_ScaleSpectrum
         ' Outside the sweep the current sector is kept, so dragging into the bottom gap leaves the
         ' dial at its end stop instead of jumping across.
         If TAngleMax < CCWMax Or TAngleMax > CWMax Then
-            Return oAngle
+            Return Sector
         End If
         Return NewSector
     End Function

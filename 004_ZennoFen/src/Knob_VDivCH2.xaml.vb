@@ -123,11 +123,9 @@ Public Class Knob_VDivCH2
     Public Function SnapAngleToSector(ByVal tAngle As Double) As Integer
 
         Dim AngleDegrees As Double
-        Dim SectorLocal As Double
         Dim snapSector As Integer
         Dim dialAngle As Double
 
-        SectorLocal = Sector
         AngleDegrees = 360 / NumberOfSectors
         ' Int floors, so adding 0.5 rounds to the nearest sector. For example, 30 / 22.5 + 0.5 =
         ' 1.83 gives 1, and -30 gives -1.
@@ -136,7 +134,7 @@ Public Class Knob_VDivCH2
 
         ' Positions beyond ±135 degrees (sectors -6..6) keep the current sector, so dragging past
         ' either end does nothing.
-        If dialAngle < CCWMax Or dialAngle > CWMax Then Return CInt(SectorLocal)
+        If dialAngle < CCWMax Or dialAngle > CWMax Then Return Sector
         Return (snapSector)
 
     End Function

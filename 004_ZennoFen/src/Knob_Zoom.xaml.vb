@@ -159,7 +159,6 @@ Partial Public Class Knob_Zoom
 
     Public Function SnapAngleToSector(ByVal tAngle As Double) As Integer
 
-        Dim Return_Sector As Double = Sector
         Dim AnglesPerSector As Double = 360 / NumberOfSectors
 
         ' Int floors, so adding 0.5 rounds to the nearest sector: 4.6 degrees is 1.5 steps, giving
@@ -170,7 +169,7 @@ Partial Public Class Knob_Zoom
         ' Outside the 270-degree arc the current sector is kept, so the dial halts at its stops:
         ' 150 degrees snaps to sector 49, which is out of range.
         If DAngle < CCWMax Or DAngle > CWMax Then
-            Return CInt(Return_Sector)
+            Return Sector
         Else
             Return DSector
         End If
