@@ -70,10 +70,9 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 		[DllImport("usbeerxste.dll", EntryPoint = "?SetTriggersRX@@YGKHHHHHHHHHHHHHHHHHHHHHHJJJHHHHHHHHHHHHHHHHJJJ@Z", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
 		public static extern uint SetTriggersRX(uint TrigXEnabled, uint TrigYEnabled, uint TrigXorYEnabled, uint TrigXandYEnabled, uint TrigXthenYEnabled, uint TrigYthenXEnabled, uint TrigX_DigitalEdgeEnabled, uint TrigX_AnalogEdgeEnabled, uint TrigX_QualifyDigitalEnabled, uint TrigX_QualifyAnalogEnabled, uint TrigX_QualifyTimeEnabled, uint TrigX_InvertDigitalQualifierEnabled, uint TrigX_InvertAnalogQualifierEnabled, uint TrigX_InvertTimeQualifierEnabled, uint TrigX_DigitalEdgeChannel, uint TrigX_DigitalEdgeRising, uint TrigX_AnalogEdgeChannel, uint TrigX_AnalogEdgeRising, uint TrigX_AnalogQualifierChannel, uint TrigX_AnalogQualifierFrom, uint TrigX_AnalogQualifierTo, uint TrigX_AnalogTriggerLevel, uint TrigX_DigitalQualifierChannelMask, uint TrigX_DigitalQualifierFrom, uint TrigX_DigitalQualifierTo, uint TrigY_DigitalEdgeEnabled, uint TrigY_AnalogEdgeEnabled, uint TrigY_QualifyDigitalEnabled, uint TrigY_QualifyAnalogEnabled, uint TrigY_QualifyTimeEnabled, uint TrigY_InvertDigitalQualifierEnabled, uint TrigY_InvertAnalogQualifierEnabled, uint TrigY_InvertTimeQualifierEnabled, uint TrigY_DigitalEdgeChannel, uint TrigY_DigitalEdgeRising, uint TrigY_AnalogEdgeChannel, uint TrigY_AnalogEdgeRising, uint TrigY_AnalogQualifierChannel, uint TrigY_AnalogQualifierFrom, uint TrigY_AnalogQualifierTo, uint TrigY_AnalogTriggerLevel, uint TrigY_DigitalQualifierChannelMask, uint TrigY_DigitalQualifierFrom, uint TrigY_DigitalQualifierTo);
 
-		public static void PrintOutput(string tsTR)
+		public static void PrintOutput(string text)
 		{
-			TextBox outputText = MyProject.Forms.Form1.OutputText;
-			outputText.Text = outputText.Text + tsTR + "\r\n";
+			MyProject.Forms.Form1.OutputText.Text += text + "\r\n";
 			MyProject.Forms.Form1.OutputText.Refresh();
 		}
 
@@ -86,7 +85,7 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 		{
 			PrintOutput("USBee RX Toolbuilder Example in Visual Basic");
 			PrintOutput("Initializing USBee RX.");
-			if (InitializeRX() == 0L)
+			if (InitializeRX() == 0)
 			{
 				PrintOutput("No USBee RX Found.");
 				return;
@@ -150,7 +149,7 @@ namespace USBeeRXToolbuilderExampleVisualBasic
 				PrintOutput("Starting a Capture. ");
 				SetTriggersRX(0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 1u, 0u, 1u, 1u, 3u, 2u, 65535u, 0u, 65535u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 0u, 1u, 0u, 1u, 1u, 3u, 2u, 65535u, 0u, 65535u);
 				uint channelmask = 268435455u;
-				StartCaptureRX(4194304u, (byte)50u, 100000000f, channelmask, 0, 0);
+				StartCaptureRX(4194304u, 50, 100000000f, channelmask, 0, 0);
 				byte running = 1;
 				while (running != 0)
 				{
