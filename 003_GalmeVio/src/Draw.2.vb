@@ -269,10 +269,10 @@ Partial Module Draw
         ' This builds the rows in display order. For each position the first in-use slot whose
         ' WaveOrder matches is stacked below the previous one. A slot whose WaveOrder is shared
         ' with an earlier slot, or lies outside 0 to 31, is skipped and keeps offset 0.
-        For rrr = 0 To 31
+        For DisplayRow = 0 To 31
             For cc = 0 To 31
                 If SavedVariable.WaveInUse(cc) = True Then
-                    If SavedVariable.WaveOrder(cc) = rrr Then
+                    If SavedVariable.WaveOrder(cc) = DisplayRow Then
                         LineOffset(cc) = Spacing
                         ' Spacing is Single but LineOffset is Integer, so each stored top is
                         ' rounded while the running total keeps its fraction.
@@ -285,57 +285,57 @@ Partial Module Draw
 
         LogTime("WavelineSetup")
 
-        Dim ggg As String
+        Dim SearchTip As String
 
-        Dim hhh As Integer
-        Dim gggg As Integer
+        Dim SlotIndex As Integer
+        Dim WaveSlot As Integer
 
         ' The loop runs over slot numbers, not display order. Each row's vertical place comes only
         ' from LineOffset.
-        For hhh = 0 To 31
+        For SlotIndex = 0 To 31
 
-            LogTime("Waveline " & Str(hhh))
-            gggg = hhh
+            LogTime("Waveline " & Str(SlotIndex))
+            WaveSlot = SlotIndex
 
-            If SavedVariable.WaveInUse(hhh) = False Then
+            If SavedVariable.WaveInUse(SlotIndex) = False Then
                 Continue For
             End If
 
             ' For bus type 201 the tooltip lists the non-empty search strings in column order,
             ' joined by a "followed by" line. Empty entries are skipped, so "A", "", "B" gives A,
             ' followed by, B. If Search_String is Nothing the tooltip is empty.
-            If SavedVariable.BusType(gggg) = 201 Then
-                ggg = ""
-                For jgh = 0 To 31
+            If SavedVariable.BusType(WaveSlot) = 201 Then
+                SearchTip = ""
+                For SearchColumn = 0 To 31
                     If SavedVariable.Search_String Is Nothing Then
 
                     Else
 
-                        If SavedVariable.Search_String(gggg, jgh) <> "" Then
-                            If ggg = "" Then
-                                ggg = SavedVariable.Search_String(gggg, jgh)
+                        If SavedVariable.Search_String(WaveSlot, SearchColumn) <> "" Then
+                            If SearchTip = "" Then
+                                SearchTip = SavedVariable.Search_String(WaveSlot, SearchColumn)
                             Else
-                                ggg = ggg & vbCrLf & "followed by " & vbCrLf & SavedVariable.Search_String(gggg, jgh)
+                                SearchTip = SearchTip & vbCrLf & "followed by " & vbCrLf & SavedVariable.Search_String(WaveSlot, SearchColumn)
                             End If
                         End If
                     End If
                 Next
 
-                WaveSearchToolTip(gggg) = ggg
+                WaveSearchToolTip(WaveSlot) = SearchTip
             End If
 
             ' The extra pixel makes each row overlap the next by one pixel. For example,
             ' LineHeight 100 on an SPI row (2 units) gives 201.
-            Dim LineHeightCurrent As Single = LineHeight * WavelineHeight(gggg) + 1
+            Dim LineHeightCurrent As Single = LineHeight * WavelineHeight(WaveSlot) + 1
 
             LogTime("BACKDROP")
             ' Each control is hidden while it is resized and repositioned, then made visible once
             ' it is back in the grid.
-            WaveBackdropControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveBackdropControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveBackdropControl(gggg).Width = 190
-            WaveBackdropControl(gggg).Height = LineHeightCurrent + 0
-            WaveBackdropControl(gggg).CornerRadius = New System.Windows.CornerRadius(10, 0, 0, 10)
+            WaveBackdropControl(WaveSlot).Width = 190
+            WaveBackdropControl(WaveSlot).Height = LineHeightCurrent + 0
+            WaveBackdropControl(WaveSlot).CornerRadius = New System.Windows.CornerRadius(10, 0, 0, 10)
 
             ' This is a horizontal gradient: a dim gray stripe to 15%, a hard edge to black, a
             ' band of the row colour from 17% to 32%, then a fade to black. On the 190 px backdrop
@@ -358,12 +358,12 @@ Partial Module Draw
 
             ' Bus type 0 with more than one of signals 0 to 17 selected is drawn as a bus in the
             ' default colour. A single signal takes that signal's own colour through WaveSignals.
-            If SavedVariable.BusType(gggg) = 0 Then
+            If SavedVariable.BusType(WaveSlot) = 0 Then
 
                 Dim ff As Integer = 0
 
                 For tt = 0 To 17
-                    If SavedVariable.SignalsInWave(gggg, tt) = True Then
+                    If SavedVariable.SignalsInWave(WaveSlot, tt) = True Then
                         ff = ff + 1
                     End If
                 Next
@@ -372,28 +372,28 @@ Partial Module Draw
 
                     GradColor = DefaultGradColor
                 Else
-                    GradColor = MediaColorFromDrawingColor(SavedVariable.SigColor(SavedVariable.WaveSignals(gggg)))
+                    GradColor = MediaColorFromDrawingColor(SavedVariable.SigColor(SavedVariable.WaveSignals(WaveSlot)))
 
                 End If
 
 
-            ElseIf SavedVariable.BusType(gggg) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
                 ' Bit 1 selects channel 1 (colour 16) and bit 2 channel 2 (colour 17). When both
                 ' bits are set, channel 1's colour wins. When neither is set, no colour is
                 ' assigned in this branch.
-                If SavedVariable.WaveSignals(gggg) And 1 Then
+                If SavedVariable.WaveSignals(WaveSlot) And 1 Then
                     GradColor = MediaColorFromDrawingColor(SavedVariable.SigColor(16))
-                ElseIf SavedVariable.WaveSignals(gggg) And 2 Then
+                ElseIf SavedVariable.WaveSignals(WaveSlot) And 2 Then
                     GradColor = MediaColorFromDrawingColor(SavedVariable.SigColor(17))
                 End If
 
-            ElseIf SavedVariable.BusType(gggg) = -1 Then
+            ElseIf SavedVariable.BusType(WaveSlot) = -1 Then
                 GradColor = System.Windows.Media.Colors.Transparent
-            ElseIf SavedVariable.BusType(gggg) = 202 Then
+            ElseIf SavedVariable.BusType(WaveSlot) = 202 Then
                 Dim ser As SolidColorBrush
                 ' The colour is looked up from "Layer " plus the protocol name, so rows with the
                 ' same protocol name ask for the same key.
-                ser = CalcUniqueColor("Layer " & SavedVariable.GraphProtocolName(gggg))
+                ser = CalcUniqueColor("Layer " & SavedVariable.GraphProtocolName(WaveSlot))
                 GradColor = ser.Color
             Else
                 GradColor = DefaultGradColor
@@ -407,7 +407,7 @@ Partial Module Draw
             ' call.
             br.Freeze()
 
-            WaveBackdropControl(gggg).Background = br
+            WaveBackdropControl(WaveSlot).Background = br
 
             Dim glo As New System.Windows.Media.Effects.DropShadowEffect
             glo.ShadowDepth = 0
@@ -418,25 +418,25 @@ Partial Module Draw
 
             glo.Freeze()
 
-            If CurrentWaveline = SavedVariable.WaveOrder(gggg) Then
-                WaveBackdropControl(gggg).Effect = Nothing
+            If CurrentWaveline = SavedVariable.WaveOrder(WaveSlot) Then
+                WaveBackdropControl(WaveSlot).Effect = Nothing
 
             Else
-                WaveBackdropControl(gggg).Effect = Nothing
+                WaveBackdropControl(WaveSlot).Effect = Nothing
 
             End If
 
-            WaveBackdropControl(gggg).Margin = New Thickness(10, LineOffset(gggg), 0, 0)
-            Form1.WaveGrid.Children.Add(WaveBackdropControl(gggg))
-            WaveBackdropControl(gggg).Visibility = 0   'visible
+            WaveBackdropControl(WaveSlot).Margin = New Thickness(10, LineOffset(WaveSlot), 0, 0)
+            Form1.WaveGrid.Children.Add(WaveBackdropControl(WaveSlot))
+            WaveBackdropControl(WaveSlot).Visibility = 0   'visible
 
             '################ BACKDROP HIGHLIGHT
             LogTime("BACKDROP HIGHLIGHT")
-            WaveBackdropHighlightControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveBackdropHighlightControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveBackdropHighlightControl(gggg).Width = 190
-            WaveBackdropHighlightControl(gggg).Height = LineHeightCurrent + 0
-            WaveBackdropHighlightControl(gggg).CornerRadius = New System.Windows.CornerRadius(10, 0, 0, 10)
+            WaveBackdropHighlightControl(WaveSlot).Width = 190
+            WaveBackdropHighlightControl(WaveSlot).Height = LineHeightCurrent + 0
+            WaveBackdropHighlightControl(WaveSlot).CornerRadius = New System.Windows.CornerRadius(10, 0, 0, 10)
 
             br = New System.Windows.Media.LinearGradientBrush
             ' This vertical gradient at 40% opacity adds thin white lines at 40% and 72% of the
@@ -460,28 +460,28 @@ Partial Module Draw
             br.Opacity = 0.4
 
             br.Freeze()
-            WaveBackdropHighlightControl(gggg).Background = br
+            WaveBackdropHighlightControl(WaveSlot).Background = br
 
-            WaveBackdropHighlightControl(gggg).Margin = New Thickness(10, LineOffset(gggg), 0, 0)
-            Form1.WaveGrid.Children.Add(WaveBackdropHighlightControl(gggg))
-            WaveBackdropHighlightControl(gggg).Visibility = Windows.Visibility.Visible
+            WaveBackdropHighlightControl(WaveSlot).Margin = New Thickness(10, LineOffset(WaveSlot), 0, 0)
+            Form1.WaveGrid.Children.Add(WaveBackdropHighlightControl(WaveSlot))
+            WaveBackdropHighlightControl(WaveSlot).Visibility = Windows.Visibility.Visible
 
             '################ LABEL
             LogTime("LABEL")
-            WaveLabelControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveLabelControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveLabelControl(gggg).Width = 40
-            WaveLabelControl(gggg).Height = LineHeightCurrent + 0
-            WaveLabelControl(gggg).Margin = New Thickness(12, LineOffset(gggg) + 0, 0, 0)
-            WaveLabelControl(gggg).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Left
+            WaveLabelControl(WaveSlot).Width = 40
+            WaveLabelControl(WaveSlot).Height = LineHeightCurrent + 0
+            WaveLabelControl(WaveSlot).Margin = New Thickness(12, LineOffset(WaveSlot) + 0, 0, 0)
+            WaveLabelControl(WaveSlot).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Left
 
-            WaveLabelControl(gggg).VerticalContentAlignment = VerticalAlignment.Center
-            WaveLabelControl(gggg).Padding = New Thickness(0)
+            WaveLabelControl(WaveSlot).VerticalContentAlignment = VerticalAlignment.Center
+            WaveLabelControl(WaveSlot).Padding = New Thickness(0)
 
-            If CurrentWaveline = SavedVariable.WaveOrder(gggg) Then
-                WaveLabelControl(gggg).Foreground = System.Windows.Media.Brushes.White
+            If CurrentWaveline = SavedVariable.WaveOrder(WaveSlot) Then
+                WaveLabelControl(WaveSlot).Foreground = System.Windows.Media.Brushes.White
             Else
-                WaveLabelControl(gggg).Foreground = System.Windows.Media.Brushes.White
+                WaveLabelControl(WaveSlot).Foreground = System.Windows.Media.Brushes.White
             End If
 
             Dim nf As Double
@@ -492,62 +492,62 @@ Partial Module Draw
 
             If nf > 14 Then nf = 14
 
-            WaveLabelControl(gggg).FontSize = nf
+            WaveLabelControl(WaveSlot).FontSize = nf
 
-            WaveLabelControl(gggg).FontFamily = New System.Windows.Media.FontFamily("Bitstream Vera Sans Mono, Lucida Console, Consolas, Global Monospace")
+            WaveLabelControl(WaveSlot).FontFamily = New System.Windows.Media.FontFamily("Bitstream Vera Sans Mono, Lucida Console, Consolas, Global Monospace")
 
             ' The label text follows the bus type. A multi-signal type 0 row reads "Bus", and a
             ' single signal shows its pod name.
-            If SavedVariable.BusType(gggg) = 0 Then
+            If SavedVariable.BusType(WaveSlot) = 0 Then
                 Dim ff As Integer = 0
 
                 For tt = 0 To 17
-                    If SavedVariable.SignalsInWave(gggg, tt) = True Then
+                    If SavedVariable.SignalsInWave(WaveSlot, tt) = True Then
                         ff = ff + 1
                     End If
                 Next
 
                 If ff > 1 Then
-                    WaveLabelControl(gggg).Content = "Bus"
+                    WaveLabelControl(WaveSlot).Content = "Bus"
                 Else
-                    WaveLabelControl(gggg).Content = SavedVariable.SignalNameOnPod(SavedVariable.WaveSignals(gggg))
+                    WaveLabelControl(WaveSlot).Content = SavedVariable.SignalNameOnPod(SavedVariable.WaveSignals(WaveSlot))
                 End If
 
-            ElseIf SavedVariable.BusType(gggg) = NAME_CONTROL_WIDTH Then
-                WaveLabelControl(gggg).Content = "~"
-            ElseIf SavedVariable.BusType(gggg) = 3 Then
-                WaveLabelControl(gggg).Content = "I2C"
-            ElseIf SavedVariable.BusType(gggg) = 6 Then
-                WaveLabelControl(gggg).Content = "SPI"
-            ElseIf SavedVariable.BusType(gggg) = 12 Then
-                WaveLabelControl(gggg).Content = "SDIO"
-            ElseIf SavedVariable.BusType(gggg) = 4 Then
-                WaveLabelControl(gggg).Content = "UART"
-            ElseIf SavedVariable.BusType(gggg) = 5 Then
-                WaveLabelControl(gggg).Content = "ONE"
-            ElseIf SavedVariable.BusType(gggg) = 8 Then
-                WaveLabelControl(gggg).Content = "I2S"
-            ElseIf SavedVariable.BusType(gggg) = 11 Then
-                WaveLabelControl(gggg).Content = "PS2"
-            ElseIf SavedVariable.BusType(gggg) = 1 Then
-                WaveLabelControl(gggg).Content = "USB"
-            ElseIf SavedVariable.BusType(gggg) = 2 Then
-                WaveLabelControl(gggg).Content = "CAN"
+            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+                WaveLabelControl(WaveSlot).Content = "~"
+            ElseIf SavedVariable.BusType(WaveSlot) = 3 Then
+                WaveLabelControl(WaveSlot).Content = "I2C"
+            ElseIf SavedVariable.BusType(WaveSlot) = 6 Then
+                WaveLabelControl(WaveSlot).Content = "SPI"
+            ElseIf SavedVariable.BusType(WaveSlot) = 12 Then
+                WaveLabelControl(WaveSlot).Content = "SDIO"
+            ElseIf SavedVariable.BusType(WaveSlot) = 4 Then
+                WaveLabelControl(WaveSlot).Content = "UART"
+            ElseIf SavedVariable.BusType(WaveSlot) = 5 Then
+                WaveLabelControl(WaveSlot).Content = "ONE"
+            ElseIf SavedVariable.BusType(WaveSlot) = 8 Then
+                WaveLabelControl(WaveSlot).Content = "I2S"
+            ElseIf SavedVariable.BusType(WaveSlot) = 11 Then
+                WaveLabelControl(WaveSlot).Content = "PS2"
+            ElseIf SavedVariable.BusType(WaveSlot) = 1 Then
+                WaveLabelControl(WaveSlot).Content = "USB"
+            ElseIf SavedVariable.BusType(WaveSlot) = 2 Then
+                WaveLabelControl(WaveSlot).Content = "CAN"
 
-            ElseIf SavedVariable.BusType(gggg) = 9 Then
-                WaveLabelControl(gggg).Content = "SER"
+            ElseIf SavedVariable.BusType(WaveSlot) = 9 Then
+                WaveLabelControl(WaveSlot).Content = "SER"
 
 
-            ElseIf SavedVariable.BusType(gggg) = 10 Then
-                WaveLabelControl(gggg).Content = "PAR"
-            ElseIf SavedVariable.BusType(gggg) = 7 Then
-                WaveLabelControl(gggg).Content = "SM"
-            ElseIf SavedVariable.BusType(gggg) = GRAPH_LEFT_OFFSET Then
-                WaveLabelControl(gggg).Content = ""
-            ElseIf SavedVariable.BusType(gggg) = 202 Then
-                WaveLabelControl(gggg).Content = "GRA"
-            ElseIf SavedVariable.BusType(gggg) = 201 Then
-                WaveLabelControl(gggg).Content = ""
+            ElseIf SavedVariable.BusType(WaveSlot) = 10 Then
+                WaveLabelControl(WaveSlot).Content = "PAR"
+            ElseIf SavedVariable.BusType(WaveSlot) = 7 Then
+                WaveLabelControl(WaveSlot).Content = "SM"
+            ElseIf SavedVariable.BusType(WaveSlot) = GRAPH_LEFT_OFFSET Then
+                WaveLabelControl(WaveSlot).Content = ""
+            ElseIf SavedVariable.BusType(WaveSlot) = 202 Then
+                WaveLabelControl(WaveSlot).Content = "GRA"
+            ElseIf SavedVariable.BusType(WaveSlot) = 201 Then
+                WaveLabelControl(WaveSlot).Content = ""
             End If
 
 
@@ -560,35 +560,35 @@ Partial Module Draw
 
             outerglow.Freeze()
 
-            WaveLabelControl(gggg).Effect = Nothing
+            WaveLabelControl(WaveSlot).Effect = Nothing
 
-            Form1.WaveGrid.Children.Add(WaveLabelControl(gggg))
-            WaveLabelControl(gggg).Visibility = 0   'visible
+            Form1.WaveGrid.Children.Add(WaveLabelControl(WaveSlot))
+            WaveLabelControl(WaveSlot).Visibility = 0   'visible
 
 
             '##################################ADD BUTTON
             LogTime("ADD")
 
-            WaveAddControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveAddControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveAddControl(gggg).Width = 12
-            WaveAddControl(gggg).Height = 12
+            WaveAddControl(WaveSlot).Width = 12
+            WaveAddControl(WaveSlot).Height = 12
             ' The "+" button sits at x 160 near the bottom of the row: its top is offset + h minus
             ' (fraction times h + 12), where the fraction is
             ' WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE and h is the row height.
-            WaveAddControl(gggg).Margin = New Thickness(160, LineOffset(gggg) + LineHeightCurrent - (WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE * LineHeightCurrent + 12), 0, 0)
-            WaveAddControl(gggg).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Center
-            WaveAddControl(gggg).VerticalContentAlignment = System.Windows.VerticalAlignment.Top
-            WaveAddControl(gggg).Opacity = 1.0
-            WaveAddControl(gggg).Padding = New Thickness(0)
-            WaveAddControl(gggg).FontSize = 10
-            WaveAddControl(gggg).FontFamily = New System.Windows.Media.FontFamily("Bitstream Vera Sans Mono, Lucida Console, Consolas, Global Monospace")
-            WaveAddControl(gggg).FontWeight = FontWeights.Bold
-            WaveAddControl(gggg).Content = "+"
-            WaveAddControl(gggg).Background = Brushes.Transparent
-            WaveAddControl(gggg).BorderThickness = New Thickness(0)
+            WaveAddControl(WaveSlot).Margin = New Thickness(160, LineOffset(WaveSlot) + LineHeightCurrent - (WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE * LineHeightCurrent + 12), 0, 0)
+            WaveAddControl(WaveSlot).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Center
+            WaveAddControl(WaveSlot).VerticalContentAlignment = System.Windows.VerticalAlignment.Top
+            WaveAddControl(WaveSlot).Opacity = 1.0
+            WaveAddControl(WaveSlot).Padding = New Thickness(0)
+            WaveAddControl(WaveSlot).FontSize = 10
+            WaveAddControl(WaveSlot).FontFamily = New System.Windows.Media.FontFamily("Bitstream Vera Sans Mono, Lucida Console, Consolas, Global Monospace")
+            WaveAddControl(WaveSlot).FontWeight = FontWeights.Bold
+            WaveAddControl(WaveSlot).Content = "+"
+            WaveAddControl(WaveSlot).Background = Brushes.Transparent
+            WaveAddControl(WaveSlot).BorderThickness = New Thickness(0)
 
-            WaveAddControl(gggg).Foreground = Brushes.White
+            WaveAddControl(WaveSlot).Foreground = Brushes.White
 
             Dim outerglow2 As New System.Windows.Media.Effects.DropShadowEffect
             outerglow2.ShadowDepth = 0
@@ -600,36 +600,36 @@ Partial Module Draw
             outerglow2.Color = System.Windows.Media.Colors.Black
             outerglow2.Freeze()
 
-            WaveAddControl(gggg).Effect = Nothing
+            WaveAddControl(WaveSlot).Effect = Nothing
 
 
-            Form1.WaveGrid.Children.Add(WaveAddControl(gggg))
+            Form1.WaveGrid.Children.Add(WaveAddControl(WaveSlot))
 
 
-            WaveAddControl(gggg).Visibility = 0 'visible
+            WaveAddControl(WaveSlot).Visibility = 0 'visible
 
             '##################################DELETE BUTTON
             LogTime("DELETE")
 
-            WaveDeleteControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveDeleteControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveDeleteControl(gggg).Width = 12
-            WaveDeleteControl(gggg).Height = 12
+            WaveDeleteControl(WaveSlot).Width = 12
+            WaveDeleteControl(WaveSlot).Height = 12
             ' The "x" button sits at x 160 near the top of the row, pushed down by the same
             ' fraction of the row height and lifted 2 px.
-            WaveDeleteControl(gggg).Margin = New Thickness(160, LineOffset(gggg) - 2 + WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE * LineHeightCurrent, 0, 0)
-            WaveDeleteControl(gggg).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Center
-            WaveDeleteControl(gggg).VerticalContentAlignment = VerticalAlignment.Bottom
-            WaveDeleteControl(gggg).Opacity = 1.0
-            WaveDeleteControl(gggg).Padding = New Thickness(0)
-            WaveDeleteControl(gggg).FontSize = 8
-            WaveDeleteControl(gggg).FontFamily = New System.Windows.Media.FontFamily("Bitstream Vera Sans Mono, Lucida Console, Consolas, Global Monospace")
-            WaveDeleteControl(gggg).FontWeight = FontWeights.Bold
-            WaveDeleteControl(gggg).Content = "x"
-            WaveDeleteControl(gggg).Background = Brushes.Transparent
-            WaveDeleteControl(gggg).BorderThickness = New Thickness(0)
+            WaveDeleteControl(WaveSlot).Margin = New Thickness(160, LineOffset(WaveSlot) - 2 + WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE * LineHeightCurrent, 0, 0)
+            WaveDeleteControl(WaveSlot).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Center
+            WaveDeleteControl(WaveSlot).VerticalContentAlignment = VerticalAlignment.Bottom
+            WaveDeleteControl(WaveSlot).Opacity = 1.0
+            WaveDeleteControl(WaveSlot).Padding = New Thickness(0)
+            WaveDeleteControl(WaveSlot).FontSize = 8
+            WaveDeleteControl(WaveSlot).FontFamily = New System.Windows.Media.FontFamily("Bitstream Vera Sans Mono, Lucida Console, Consolas, Global Monospace")
+            WaveDeleteControl(WaveSlot).FontWeight = FontWeights.Bold
+            WaveDeleteControl(WaveSlot).Content = "x"
+            WaveDeleteControl(WaveSlot).Background = Brushes.Transparent
+            WaveDeleteControl(WaveSlot).BorderThickness = New Thickness(0)
 
-            WaveDeleteControl(gggg).Foreground = Brushes.White
+            WaveDeleteControl(WaveSlot).Foreground = Brushes.White
 
             Dim outerglow4 As New System.Windows.Media.Effects.DropShadowEffect
             outerglow4.ShadowDepth = 0
@@ -641,20 +641,20 @@ Partial Module Draw
             outerglow4.Color = System.Windows.Media.Colors.Black
             outerglow4.Freeze()
 
-            WaveDeleteControl(gggg).Effect = Nothing
+            WaveDeleteControl(WaveSlot).Effect = Nothing
 
-            Form1.WaveGrid.Children.Add(WaveDeleteControl(gggg))
-            WaveDeleteControl(gggg).Visibility = Windows.Visibility.Visible
+            Form1.WaveGrid.Children.Add(WaveDeleteControl(WaveSlot))
+            WaveDeleteControl(WaveSlot).Visibility = Windows.Visibility.Visible
 
             '################ NAME
             LogTime("NAME")
-            WaveNameControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveNameControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveNameControl(gggg).Width = 100
-            WaveNameControl(gggg).Height = LineHeightCurrent + 0
+            WaveNameControl(WaveSlot).Width = 100
+            WaveNameControl(WaveSlot).Height = LineHeightCurrent + 0
             ' The name box starts at x 58, to the right of the 40 px label at x 12, and is pushed
             ' down by the same fraction of the row height.
-            WaveNameControl(gggg).Margin = New Thickness(58, LineOffset(gggg) + LineHeightCurrent * WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE, 0, 0)
+            WaveNameControl(WaveSlot).Margin = New Thickness(58, LineOffset(WaveSlot) + LineHeightCurrent * WAVELINE_INSIDE_LABEL_HORIZONTAL_MARGIN_PERCENTAGE, 0, 0)
             Dim outerglow3 As New System.Windows.Media.Effects.DropShadowEffect
             outerglow3.ShadowDepth = 0
 
@@ -665,45 +665,45 @@ Partial Module Draw
             outerglow3.Color = System.Windows.Media.Colors.Black
             outerglow3.Freeze()
 
-            WaveNameControl(gggg).Effect = Nothing
+            WaveNameControl(WaveSlot).Effect = Nothing
 
-            WaveNameControl(gggg).HorizontalContentAlignment = Windows.HorizontalAlignment.Center
-            WaveNameControl(gggg).VerticalContentAlignment = VerticalAlignment.Top
-            WaveNameControl(gggg).BorderThickness = New Thickness(0)
+            WaveNameControl(WaveSlot).HorizontalContentAlignment = Windows.HorizontalAlignment.Center
+            WaveNameControl(WaveSlot).VerticalContentAlignment = VerticalAlignment.Top
+            WaveNameControl(WaveSlot).BorderThickness = New Thickness(0)
 
-            WaveNameControl(gggg).Foreground = Brushes.White
-            WaveNameControl(gggg).Background = Brushes.Transparent
-            WaveNameControl(gggg).Opacity = 1
+            WaveNameControl(WaveSlot).Foreground = Brushes.White
+            WaveNameControl(WaveSlot).Background = Brushes.Transparent
+            WaveNameControl(WaveSlot).Opacity = 1
             ' CInt rounds half to even, so a LineHeight of 25 gives 12.5, which becomes 12, and a
             ' LineHeight of 27 gives 13.5, which becomes 14.
             nf = LineHeight / 2
             If nf > 14 Then nf = 14
-            WaveNameControl(gggg).FontSize = CInt(nf)
+            WaveNameControl(WaveSlot).FontSize = CInt(nf)
 
-            If SavedVariable.BusType(gggg) = 0 Then
+            If SavedVariable.BusType(WaveSlot) = 0 Then
                 Dim ff As Integer = 0
 
                 For tt = 0 To 17
-                    If SavedVariable.SignalsInWave(gggg, tt) = True Then
+                    If SavedVariable.SignalsInWave(WaveSlot, tt) = True Then
                         ff = ff + 1
                     End If
                 Next
 
                 If ff > 1 Then
-                    WaveNameControl(gggg).Text = SavedVariable.WaveName(gggg)
+                    WaveNameControl(WaveSlot).Text = SavedVariable.WaveName(WaveSlot)
                 Else
-                    WaveNameControl(gggg).Text = SavedVariable.SignalNameOnScreen(SavedVariable.WaveSignals(gggg))
+                    WaveNameControl(WaveSlot).Text = SavedVariable.SignalNameOnScreen(SavedVariable.WaveSignals(WaveSlot))
                 End If
-            ElseIf SavedVariable.BusType(gggg) = NAME_CONTROL_WIDTH Then
-                WaveNameControl(gggg).Text = SavedVariable.WaveName(gggg)
+            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+                WaveNameControl(WaveSlot).Text = SavedVariable.WaveName(WaveSlot)
             Else
-                WaveNameControl(gggg).Text = SavedVariable.WaveName(gggg)
+                WaveNameControl(WaveSlot).Text = SavedVariable.WaveName(WaveSlot)
             End If
 
-            WaveNameControl(gggg).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Center
+            WaveNameControl(WaveSlot).HorizontalContentAlignment = System.Windows.HorizontalAlignment.Center
 
-            Form1.WaveGrid.Children.Add(WaveNameControl(gggg))
-            WaveNameControl(gggg).Visibility = 0   'visible
+            Form1.WaveGrid.Children.Add(WaveNameControl(WaveSlot))
+            WaveNameControl(WaveSlot).Visibility = 0   'visible
 
             '######################################### Trigger
 
@@ -712,44 +712,44 @@ Partial Module Draw
             ' 0 or NAME_CONTROL_WIDTH). They sit side by side at x 174 and 187, 13 px each,
             ' vertically centred. For example, with a 41 px row the top is offset + 10.5.
             If CheckLicense = True Then
-                If SavedVariable.BusType(gggg) <> 0 And SavedVariable.BusType(gggg) <> NAME_CONTROL_WIDTH Then
-                    WaveSearchLeftControl(gggg).Visibility = Windows.Visibility.Hidden
+                If SavedVariable.BusType(WaveSlot) <> 0 And SavedVariable.BusType(WaveSlot) <> NAME_CONTROL_WIDTH Then
+                    WaveSearchLeftControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-                    WaveSearchLeftControl(gggg).Width = 13
-                    WaveSearchLeftControl(gggg).Height = 20
-                    WaveSearchLeftControl(gggg).Margin = New Thickness(174, LineOffset(gggg) + (LineHeightCurrent - 20) / 2, 0, 0)
-                    WaveSearchLeftControl(gggg).Content = "<"
-                    WaveSearchLeftControl(gggg).Padding = New Thickness(0)
-                    WaveSearchLeftControl(gggg).Visibility = 0
-                    Form1.WaveGrid.Children.Add(WaveSearchLeftControl(gggg))
+                    WaveSearchLeftControl(WaveSlot).Width = 13
+                    WaveSearchLeftControl(WaveSlot).Height = 20
+                    WaveSearchLeftControl(WaveSlot).Margin = New Thickness(174, LineOffset(WaveSlot) + (LineHeightCurrent - 20) / 2, 0, 0)
+                    WaveSearchLeftControl(WaveSlot).Content = "<"
+                    WaveSearchLeftControl(WaveSlot).Padding = New Thickness(0)
+                    WaveSearchLeftControl(WaveSlot).Visibility = 0
+                    Form1.WaveGrid.Children.Add(WaveSearchLeftControl(WaveSlot))
                 End If
 
 
                 LogTime("SEARCH Right BUTTON")
 
-                If SavedVariable.BusType(gggg) <> 0 And SavedVariable.BusType(gggg) <> NAME_CONTROL_WIDTH Then
+                If SavedVariable.BusType(WaveSlot) <> 0 And SavedVariable.BusType(WaveSlot) <> NAME_CONTROL_WIDTH Then
 
 
-                    WaveSearchRightControl(gggg).Visibility = Windows.Visibility.Hidden
+                    WaveSearchRightControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-                    WaveSearchRightControl(gggg).Width = 13
-                    WaveSearchRightControl(gggg).Height = 20
-                    WaveSearchRightControl(gggg).Margin = New Thickness(187, LineOffset(gggg) + (LineHeightCurrent - 20) / 2, 0, 0)
-                    WaveSearchRightControl(gggg).Content = ">"
-                    WaveSearchRightControl(gggg).Padding = New Thickness(0)
-                    WaveSearchRightControl(gggg).Visibility = 0
-                    Form1.WaveGrid.Children.Add(WaveSearchRightControl(gggg))
+                    WaveSearchRightControl(WaveSlot).Width = 13
+                    WaveSearchRightControl(WaveSlot).Height = 20
+                    WaveSearchRightControl(WaveSlot).Margin = New Thickness(187, LineOffset(WaveSlot) + (LineHeightCurrent - 20) / 2, 0, 0)
+                    WaveSearchRightControl(WaveSlot).Content = ">"
+                    WaveSearchRightControl(WaveSlot).Padding = New Thickness(0)
+                    WaveSearchRightControl(WaveSlot).Visibility = 0
+                    Form1.WaveGrid.Children.Add(WaveSearchRightControl(WaveSlot))
                 End If
             End If
 
             LogTime("TRIGGER")
-            WaveTriggerControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
-            WaveTriggerControl(gggg).Width = 20
-            WaveTriggerControl(gggg).Height = 20
+            WaveTriggerControl(WaveSlot).Width = 20
+            WaveTriggerControl(WaveSlot).Height = 20
             ' The trigger button shares x 174 with the left search button. It is still added on
             ' protocol rows but stays hidden there, so only the search buttons show.
-            WaveTriggerControl(gggg).Margin = New Thickness(174, LineOffset(gggg) + (LineHeightCurrent - 20) / 2, 0, 0)
+            WaveTriggerControl(WaveSlot).Margin = New Thickness(174, LineOffset(WaveSlot) + (LineHeightCurrent - 20) / 2, 0, 0)
 
             br = New System.Windows.Media.LinearGradientBrush
             br.StartPoint = New System.Windows.Point(0.5, 0)
@@ -765,7 +765,7 @@ Partial Module Draw
             br.Opacity = OUTER_GLOW_DEFAULT
             br.Freeze()
 
-            WaveTriggerControl(gggg).Background = br
+            WaveTriggerControl(WaveSlot).Background = br
 
 
             Dim buttoncanvas As New System.Windows.Controls.Canvas
@@ -787,41 +787,41 @@ Partial Module Draw
 
             StartDrawing()
 
-            SetBrushes(New SolidColorBrush(MediaColorFromDrawingColor(SavedVariable.SigColor(SavedVariable.WaveSignals(gggg)))), New SolidColorBrush(MediaColorFromDrawingColor(SavedVariable.SigColor(SavedVariable.WaveSignals(gggg)))), 2)
+            SetBrushes(New SolidColorBrush(MediaColorFromDrawingColor(SavedVariable.SigColor(SavedVariable.WaveSignals(WaveSlot)))), New SolidColorBrush(MediaColorFromDrawingColor(SavedVariable.SigColor(SavedVariable.WaveSignals(WaveSlot)))), 2)
 
             ' Even settings (0, 2, 4) draw a rising step and odd settings (1, 3, 5) a falling one,
             ' since Y grows downward. Settings 0 and 1 use the signal colour, 2 and 3 green, and 4
             ' and 5 red. Setting -1 or any other value draws nothing.
-            If SavedVariable.TriggerSetting(gggg) = 0 Then
+            If SavedVariable.TriggerSetting(WaveSlot) = 0 Then
                 DrawLine(LeftX, BotY, MidX, BotY)
                 DrawLine(MidX, BotY, MidX, TopY)
                 DrawLine(MidX, TopY, RightY, TopY)
-            ElseIf SavedVariable.TriggerSetting(gggg) = 1 Then
+            ElseIf SavedVariable.TriggerSetting(WaveSlot) = 1 Then
                 DrawLine(LeftX, TopY, MidX, TopY)
                 DrawLine(MidX, TopY, MidX, BotY)
                 DrawLine(MidX, BotY, RightY, BotY)
-            ElseIf SavedVariable.TriggerSetting(gggg) = 2 Then
+            ElseIf SavedVariable.TriggerSetting(WaveSlot) = 2 Then
                 SetBrushes(Brushes.Green, Brushes.Green, 2)
                 DrawLine(LeftX, BotY, MidX, BotY)
                 DrawLine(MidX, BotY, MidX, TopY)
                 DrawLine(MidX, TopY, RightY, TopY)
-            ElseIf SavedVariable.TriggerSetting(gggg) = 3 Then
+            ElseIf SavedVariable.TriggerSetting(WaveSlot) = 3 Then
                 SetBrushes(Brushes.Green, Brushes.Green, 2)
                 DrawLine(LeftX, TopY, MidX, TopY)
                 DrawLine(MidX, TopY, MidX, BotY)
                 DrawLine(MidX, BotY, RightY, BotY)
-            ElseIf SavedVariable.TriggerSetting(gggg) = 4 Then
+            ElseIf SavedVariable.TriggerSetting(WaveSlot) = 4 Then
                 SetBrushes(Brushes.Red, Brushes.Red, 2)
                 DrawLine(LeftX, BotY, MidX, BotY)
                 DrawLine(MidX, BotY, MidX, TopY)
                 DrawLine(MidX, TopY, RightY, TopY)
-            ElseIf SavedVariable.TriggerSetting(gggg) = 5 Then
+            ElseIf SavedVariable.TriggerSetting(WaveSlot) = 5 Then
                 SetBrushes(Brushes.Red, Brushes.Red, 2)
                 DrawLine(LeftX, TopY, MidX, TopY)
                 DrawLine(MidX, TopY, MidX, BotY)
                 DrawLine(MidX, BotY, RightY, BotY)
 
-            ElseIf SavedVariable.TriggerSetting(gggg) = -1 Then
+            ElseIf SavedVariable.TriggerSetting(WaveSlot) = -1 Then
             End If
 
             Dim ftextshadow As New System.Windows.Media.Effects.DropShadowEffect
@@ -831,50 +831,50 @@ Partial Module Draw
 
             FinishDrawing(buttoncanvas.Children, 1.0, ftextshadow)
 
-            WaveTriggerControl(gggg).Content = buttoncanvas
-            WaveTriggerControl(gggg).Padding = New Thickness(0)
-            Form1.WaveGrid.Children.Add(WaveTriggerControl(gggg))
+            WaveTriggerControl(WaveSlot).Content = buttoncanvas
+            WaveTriggerControl(WaveSlot).Padding = New Thickness(0)
+            Form1.WaveGrid.Children.Add(WaveTriggerControl(WaveSlot))
 
             ' The trigger button shows on single-signal type 0 rows, and on NAME_CONTROL_WIDTH
             ' rows only when licensed, where it moves to 5 px below the row top. Every other case
             ' keeps the Hidden set above.
-            If SavedVariable.BusType(gggg) = 0 Then
+            If SavedVariable.BusType(WaveSlot) = 0 Then
                 Dim ff As Integer = 0
 
                 For tt = 0 To 17
-                    If SavedVariable.SignalsInWave(gggg, tt) = True Then
+                    If SavedVariable.SignalsInWave(WaveSlot, tt) = True Then
                         ff = ff + 1
                     End If
                 Next
 
                 If ff > 1 Then
-                    WaveTriggerControl(gggg).Visibility = Windows.Visibility.Hidden
+                    WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Hidden
                 Else
-                    WaveTriggerControl(gggg).Visibility = Windows.Visibility.Visible
+                    WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Visible
                 End If
-            ElseIf SavedVariable.BusType(gggg) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
                 If CheckLicense = True Then
 
-                    WaveTriggerControl(gggg).Visibility = Windows.Visibility.Visible
-                    WaveTriggerControl(gggg).Margin = New Thickness(174, LineOffset(gggg) + 5, 0, 0)
+                    WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Visible
+                    WaveTriggerControl(WaveSlot).Margin = New Thickness(174, LineOffset(WaveSlot) + 5, 0, 0)
 
 
                 End If
 
 
             Else
-                WaveTriggerControl(gggg).Visibility = Windows.Visibility.Hidden
+                WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
             End If
 
             '################ GRAPH
             LogTime("GRAPH")
-            WaveGraphControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveGraphControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
             ' The graph takes the width from the last layout pass, so it only matches the current
             ' window width if that layout ran after the resize.
-            WaveGraphControl(gggg).Width = Form1.PaintGrid.ActualWidth
-            WaveGraphControl(gggg).Height = LineHeightCurrent + 0
+            WaveGraphControl(WaveSlot).Width = Form1.PaintGrid.ActualWidth
+            WaveGraphControl(WaveSlot).Height = LineHeightCurrent + 0
 
             br = New System.Windows.Media.LinearGradientBrush
             br.StartPoint = New Windows.Point(0, 0)
@@ -889,8 +889,8 @@ Partial Module Draw
             GradColor = MediaColorFromDrawingColor(SavedConfig.AnalogBackground)
 
 
-            For twr = 0 To 15
-                If SavedVariable.SignalsInWave(gggg, twr) = True Then
+            For SignalIndex = 0 To 15
+                If SavedVariable.SignalsInWave(WaveSlot, SignalIndex) = True Then
                     GradColor = MediaColorFromDrawingColor(SavedConfig.DigitalBackground)
                 End If
             Next
@@ -915,98 +915,98 @@ Partial Module Draw
             br.Opacity = 1
             br.Freeze()
 
-            WaveGraphControl(gggg).Background = New System.Windows.Media.SolidColorBrush(GradColor)
+            WaveGraphControl(WaveSlot).Background = New System.Windows.Media.SolidColorBrush(GradColor)
 
-            WaveGraphControl(gggg).Background = br
-            WaveGraphControl(gggg).Opacity = 1
-            WaveGraphControl(gggg).ClipToBounds = False
-            WaveGraphControl(gggg).Margin = New Thickness(0, LineOffset(gggg) + 0, 0, 0)
-            WaveGraphControl(gggg).SetValue(Panel.ZIndexProperty, 0)
-            Form1.PaintGrid.Children.Add(WaveGraphControl(gggg))
+            WaveGraphControl(WaveSlot).Background = br
+            WaveGraphControl(WaveSlot).Opacity = 1
+            WaveGraphControl(WaveSlot).ClipToBounds = False
+            WaveGraphControl(WaveSlot).Margin = New Thickness(0, LineOffset(WaveSlot) + 0, 0, 0)
+            WaveGraphControl(WaveSlot).SetValue(Panel.ZIndexProperty, 0)
+            Form1.PaintGrid.Children.Add(WaveGraphControl(WaveSlot))
             Form1.PaintGrid.SetValue(Panel.ZIndexProperty, 0)
 
             ' Non-201 rows have their tooltip cleared, so a slot that changes bus type does not
             ' keep an old search list.
-            If SavedVariable.BusType(gggg) = 201 Then
-                WaveGraphControl(gggg).ToolTip = WaveSearchToolTip(gggg)
+            If SavedVariable.BusType(WaveSlot) = 201 Then
+                WaveGraphControl(WaveSlot).ToolTip = WaveSearchToolTip(WaveSlot)
 
             Else
-                WaveGraphControl(gggg).ToolTip = Nothing
+                WaveGraphControl(WaveSlot).ToolTip = Nothing
             End If
 
-            WaveGraphControl(gggg).Visibility = 0   'visible
+            WaveGraphControl(WaveSlot).Visibility = 0   'visible
 
             LogTime("Analog Volts Per Division slider")
-            WaveVoltsPerDivControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveVoltsPerDivControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
             ' On analog rows, channel 1 knobs sit at one fifth of the row height and channel 2
             ' knobs at three fifths, each one third of the row height tall. The knobs sit at x 40
             ' and 106.5 (40 + 66.5). For a 201 px row: channel 1 at +40.2, channel 2 at +120.6,
             ' each 67 px tall.
-            If SavedVariable.BusType(gggg) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
 
                 Dim analog_grid As Primitives.UniformGrid
 
 
                 analog_grid = New Primitives.UniformGrid
                 analog_grid.Rows = 2
-                analog_grid.Margin = New Thickness(43, LineOffset(gggg), 174, LineOffset(gggg) + LineHeightCurrent)
+                analog_grid.Margin = New Thickness(43, LineOffset(WaveSlot), 174, LineOffset(WaveSlot) + LineHeightCurrent)
 
 
-                If SavedVariable.WaveSignals(gggg) And 1 Then
+                If SavedVariable.WaveSignals(WaveSlot) And 1 Then
 
-                    WaveVoltsPerDivCH1Knob(gggg).Width = 66.5
-                    WaveVoltsPerDivCH1Knob(gggg).Height = LineHeightCurrent / 3
-                    WaveVoltsPerDivCH1Knob(gggg).Padding = New Thickness(1, 1, 1, 1)
-                    WaveVoltsPerDivCH1Knob(gggg).Margin = New Thickness(40, LineOffset(gggg) + LineHeightCurrent / 5, 0, 0)
+                    WaveVoltsPerDivCH1Knob(WaveSlot).Width = 66.5
+                    WaveVoltsPerDivCH1Knob(WaveSlot).Height = LineHeightCurrent / 3
+                    WaveVoltsPerDivCH1Knob(WaveSlot).Padding = New Thickness(1, 1, 1, 1)
+                    WaveVoltsPerDivCH1Knob(WaveSlot).Margin = New Thickness(40, LineOffset(WaveSlot) + LineHeightCurrent / 5, 0, 0)
 
-                    Form1.WaveGrid.Children.Add(WaveVoltsPerDivCH1Knob(gggg))
-
-
-                    WaveOffsetCH1Knob(gggg).Width = 66.5
-                    WaveOffsetCH1Knob(gggg).Height = LineHeightCurrent / 3
-                    WaveOffsetCH1Knob(gggg).Padding = New Thickness(1, 1, 1, 1)
-                    WaveOffsetCH1Knob(gggg).Margin = New Thickness(106.5, LineOffset(gggg) + LineHeightCurrent / 5, 0, 0)
+                    Form1.WaveGrid.Children.Add(WaveVoltsPerDivCH1Knob(WaveSlot))
 
 
-                    Form1.WaveGrid.Children.Add(WaveOffsetCH1Knob(gggg))
+                    WaveOffsetCH1Knob(WaveSlot).Width = 66.5
+                    WaveOffsetCH1Knob(WaveSlot).Height = LineHeightCurrent / 3
+                    WaveOffsetCH1Knob(WaveSlot).Padding = New Thickness(1, 1, 1, 1)
+                    WaveOffsetCH1Knob(WaveSlot).Margin = New Thickness(106.5, LineOffset(WaveSlot) + LineHeightCurrent / 5, 0, 0)
+
+
+                    Form1.WaveGrid.Children.Add(WaveOffsetCH1Knob(WaveSlot))
                 End If
 
-                If SavedVariable.WaveSignals(gggg) And 2 Then
+                If SavedVariable.WaveSignals(WaveSlot) And 2 Then
 
-                    WaveVoltsPerDivCH2Knob(gggg).Width = 66.5
-                    WaveVoltsPerDivCH2Knob(gggg).Height = LineHeightCurrent / 3
-                    WaveVoltsPerDivCH2Knob(gggg).Padding = New Thickness(1, 1, 1, 1)
-                    WaveVoltsPerDivCH2Knob(gggg).Margin = New Thickness(40, LineOffset(gggg) + LineHeightCurrent * 3 / 5, 0, 0)
+                    WaveVoltsPerDivCH2Knob(WaveSlot).Width = 66.5
+                    WaveVoltsPerDivCH2Knob(WaveSlot).Height = LineHeightCurrent / 3
+                    WaveVoltsPerDivCH2Knob(WaveSlot).Padding = New Thickness(1, 1, 1, 1)
+                    WaveVoltsPerDivCH2Knob(WaveSlot).Margin = New Thickness(40, LineOffset(WaveSlot) + LineHeightCurrent * 3 / 5, 0, 0)
 
-                    Form1.WaveGrid.Children.Add(WaveVoltsPerDivCH2Knob(gggg))
-
-
-                    WaveOffsetCH2Knob(gggg).Width = 66.5
-                    WaveOffsetCH2Knob(gggg).Height = LineHeightCurrent / 3
-                    WaveOffsetCH2Knob(gggg).Padding = New Thickness(1, 1, 1, 1)
-                    WaveOffsetCH2Knob(gggg).Margin = New Thickness(106.5, LineOffset(gggg) + LineHeightCurrent * 3 / 5, 0, 0)
+                    Form1.WaveGrid.Children.Add(WaveVoltsPerDivCH2Knob(WaveSlot))
 
 
-                    Form1.WaveGrid.Children.Add(WaveOffsetCH2Knob(gggg))
+                    WaveOffsetCH2Knob(WaveSlot).Width = 66.5
+                    WaveOffsetCH2Knob(WaveSlot).Height = LineHeightCurrent / 3
+                    WaveOffsetCH2Knob(WaveSlot).Padding = New Thickness(1, 1, 1, 1)
+                    WaveOffsetCH2Knob(WaveSlot).Margin = New Thickness(106.5, LineOffset(WaveSlot) + LineHeightCurrent * 3 / 5, 0, 0)
+
+
+                    Form1.WaveGrid.Children.Add(WaveOffsetCH2Knob(WaveSlot))
                 End If
 
                 ' The volts per division slider is reset to 3 on every arrange, in whole steps
                 ' from 0 to 12.
-                WaveVoltsPerDivControl(gggg).Maximum = 12
-                WaveVoltsPerDivControl(gggg).Minimum = 0
-                WaveVoltsPerDivControl(gggg).Width = 100
-                WaveVoltsPerDivControl(gggg).Value = 3
-                WaveVoltsPerDivControl(gggg).VerticalAlignment = Windows.VerticalAlignment.Stretch
+                WaveVoltsPerDivControl(WaveSlot).Maximum = 12
+                WaveVoltsPerDivControl(WaveSlot).Minimum = 0
+                WaveVoltsPerDivControl(WaveSlot).Width = 100
+                WaveVoltsPerDivControl(WaveSlot).Value = 3
+                WaveVoltsPerDivControl(WaveSlot).VerticalAlignment = Windows.VerticalAlignment.Stretch
 
-                WaveVoltsPerDivControl(gggg).SmallChange = 1
-                WaveVoltsPerDivControl(gggg).IsSnapToTickEnabled = True
+                WaveVoltsPerDivControl(WaveSlot).SmallChange = 1
+                WaveVoltsPerDivControl(WaveSlot).IsSnapToTickEnabled = True
 
-                WaveVoltsPerDivControl(gggg).TickPlacement = Windows.Controls.Primitives.TickPlacement.BottomRight
+                WaveVoltsPerDivControl(WaveSlot).TickPlacement = Windows.Controls.Primitives.TickPlacement.BottomRight
 
-                WaveVoltsPerDivControl(gggg).Orientation = System.Windows.Controls.Orientation.Horizontal
-                WaveVoltsPerDivControl(gggg).Width = 100
-                WaveVoltsPerDivControl(gggg).Margin = New Thickness(58, LineOffset(gggg) + LineHeightCurrent / 2, 0, 0)
+                WaveVoltsPerDivControl(WaveSlot).Orientation = System.Windows.Controls.Orientation.Horizontal
+                WaveVoltsPerDivControl(WaveSlot).Width = 100
+                WaveVoltsPerDivControl(WaveSlot).Margin = New Thickness(58, LineOffset(WaveSlot) + LineHeightCurrent / 2, 0, 0)
 
 
                 Dim outerglow5 As New System.Windows.Media.Effects.DropShadowEffect
@@ -1019,9 +1019,9 @@ Partial Module Draw
                 outerglow5.Color = System.Windows.Media.Colors.Black
                 outerglow5.Freeze()
 
-                WaveVoltsPerDivControl(gggg).Effect = Nothing
+                WaveVoltsPerDivControl(WaveSlot).Effect = Nothing
 
-                WaveVoltsPerDivControl(gggg).UpdateLayout()
+                WaveVoltsPerDivControl(WaveSlot).UpdateLayout()
 
 
                 br = New System.Windows.Media.LinearGradientBrush
@@ -1038,43 +1038,43 @@ Partial Module Draw
 
                 br.Freeze()
 
-                WaveVoltsPerDivControl(gggg).Background = br
+                WaveVoltsPerDivControl(WaveSlot).Background = br
 
-                WaveVoltsPerDivControl(gggg).Visibility = 0   'visible
+                WaveVoltsPerDivControl(WaveSlot).Visibility = 0   'visible
 
 
 
 
             Else
 
-                WaveVoltsPerDivControl(gggg).Visibility = Windows.Visibility.Hidden
+                WaveVoltsPerDivControl(WaveSlot).Visibility = Windows.Visibility.Hidden
             End If
 
             LogTime("Analog Volts Trigger Offset slider")
 
-            WaveVoltsOffsetControl(gggg).Visibility = Windows.Visibility.Hidden
+            WaveVoltsOffsetControl(WaveSlot).Visibility = Windows.Visibility.Hidden
             ' The trigger level slider is set up only when licensed, is added to every row, and is
             ' shown only on NAME_CONTROL_WIDTH rows. It is h/2 tall starting at h/4, so it is
             ' centred on the row. Unlicensed, it stays Hidden and is not added.
             If CheckLicense = True Then
 
 
-                WaveVoltsOffsetControl(gggg).Maximum = 10
-                WaveVoltsOffsetControl(gggg).Minimum = -10
-                WaveVoltsOffsetControl(gggg).Value = GlobalTriggerLevel
-                WaveVoltsOffsetControl(gggg).Height = LineHeightCurrent / 2
-                WaveVoltsOffsetControl(gggg).VerticalAlignment = Windows.VerticalAlignment.Stretch
+                WaveVoltsOffsetControl(WaveSlot).Maximum = 10
+                WaveVoltsOffsetControl(WaveSlot).Minimum = -10
+                WaveVoltsOffsetControl(WaveSlot).Value = GlobalTriggerLevel
+                WaveVoltsOffsetControl(WaveSlot).Height = LineHeightCurrent / 2
+                WaveVoltsOffsetControl(WaveSlot).VerticalAlignment = Windows.VerticalAlignment.Stretch
 
-                WaveVoltsOffsetControl(gggg).SmallChange = 0.01
-                WaveVoltsOffsetControl(gggg).TickFrequency = 0.01
-
-
-                WaveVoltsOffsetControl(gggg).IsSnapToTickEnabled = True
+                WaveVoltsOffsetControl(WaveSlot).SmallChange = 0.01
+                WaveVoltsOffsetControl(WaveSlot).TickFrequency = 0.01
 
 
-                WaveVoltsOffsetControl(gggg).Orientation = System.Windows.Controls.Orientation.Vertical
-                WaveVoltsOffsetControl(gggg).Width = 20
-                WaveVoltsOffsetControl(gggg).Margin = New Thickness(174, LineOffset(gggg) + LineHeightCurrent / 4, 0, 0)
+                WaveVoltsOffsetControl(WaveSlot).IsSnapToTickEnabled = True
+
+
+                WaveVoltsOffsetControl(WaveSlot).Orientation = System.Windows.Controls.Orientation.Vertical
+                WaveVoltsOffsetControl(WaveSlot).Width = 20
+                WaveVoltsOffsetControl(WaveSlot).Margin = New Thickness(174, LineOffset(WaveSlot) + LineHeightCurrent / 4, 0, 0)
 
                 Dim outerglow6 As New System.Windows.Media.Effects.DropShadowEffect
                 outerglow6.ShadowDepth = 0
@@ -1086,15 +1086,15 @@ Partial Module Draw
                 outerglow6.Color = System.Windows.Media.Colors.Black
                 outerglow6.Freeze()
 
-                WaveVoltsOffsetControl(gggg).Effect = Nothing
+                WaveVoltsOffsetControl(WaveSlot).Effect = Nothing
 
-                Form1.WaveGrid.Children.Add(WaveVoltsOffsetControl(gggg))
+                Form1.WaveGrid.Children.Add(WaveVoltsOffsetControl(WaveSlot))
 
-                If SavedVariable.BusType(gggg) = NAME_CONTROL_WIDTH Then
-                    WaveVoltsOffsetControl(gggg).Visibility = Windows.Visibility.Visible
+                If SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+                    WaveVoltsOffsetControl(WaveSlot).Visibility = Windows.Visibility.Visible
 
                 Else
-                    WaveVoltsOffsetControl(gggg).Visibility = Windows.Visibility.Hidden
+                    WaveVoltsOffsetControl(WaveSlot).Visibility = Windows.Visibility.Hidden
                 End If
             End If
 
@@ -1105,30 +1105,30 @@ Partial Module Draw
 
             ' Spectrum rows reuse the channel 1 knob positions and put mode buttons under the
             ' knobs, starting at one fifth plus one third of the row height.
-            If SavedVariable.BusType(gggg) = 300 Then
+            If SavedVariable.BusType(WaveSlot) = 300 Then
 
                 Dim analog_grid As Primitives.UniformGrid
 
 
                 analog_grid = New Primitives.UniformGrid
                 analog_grid.Rows = 2
-                analog_grid.Margin = New Thickness(43, LineOffset(gggg), 174, LineOffset(gggg) + LineHeightCurrent)
+                analog_grid.Margin = New Thickness(43, LineOffset(WaveSlot), 174, LineOffset(WaveSlot) + LineHeightCurrent)
 
-                WaveScaleSpectrumKnob(gggg).Width = 66.5
-                WaveScaleSpectrumKnob(gggg).Height = LineHeightCurrent / 3
-                WaveScaleSpectrumKnob(gggg).Padding = New Thickness(1, 1, 1, 1)
-                WaveScaleSpectrumKnob(gggg).Margin = New Thickness(40, LineOffset(gggg) + LineHeightCurrent / 5, 0, 0)
+                WaveScaleSpectrumKnob(WaveSlot).Width = 66.5
+                WaveScaleSpectrumKnob(WaveSlot).Height = LineHeightCurrent / 3
+                WaveScaleSpectrumKnob(WaveSlot).Padding = New Thickness(1, 1, 1, 1)
+                WaveScaleSpectrumKnob(WaveSlot).Margin = New Thickness(40, LineOffset(WaveSlot) + LineHeightCurrent / 5, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveScaleSpectrumKnob(gggg))
-
-
-                WaveOffsetSpectrumKnob(gggg).Width = 66.5
-                WaveOffsetSpectrumKnob(gggg).Height = LineHeightCurrent / 3
-                WaveOffsetSpectrumKnob(gggg).Padding = New Thickness(1, 1, 1, 1)
-                WaveOffsetSpectrumKnob(gggg).Margin = New Thickness(106.5, LineOffset(gggg) + LineHeightCurrent / 5, 0, 0)
+                Form1.WaveGrid.Children.Add(WaveScaleSpectrumKnob(WaveSlot))
 
 
-                Form1.WaveGrid.Children.Add(WaveOffsetSpectrumKnob(gggg))
+                WaveOffsetSpectrumKnob(WaveSlot).Width = 66.5
+                WaveOffsetSpectrumKnob(WaveSlot).Height = LineHeightCurrent / 3
+                WaveOffsetSpectrumKnob(WaveSlot).Padding = New Thickness(1, 1, 1, 1)
+                WaveOffsetSpectrumKnob(WaveSlot).Margin = New Thickness(106.5, LineOffset(WaveSlot) + LineHeightCurrent / 5, 0, 0)
+
+
+                Form1.WaveGrid.Children.Add(WaveOffsetSpectrumKnob(WaveSlot))
 
                 Dim tspaceGap As Integer
                 Dim tspaceLeft As Integer
@@ -1151,90 +1151,90 @@ Partial Module Draw
                 tspaceHeight = 15
                 tspaceVertical = 3
 
-                tstartVerticalButtons = LineOffset(gggg) + LineHeightCurrent / 5 + LineHeightCurrent / 3
+                tstartVerticalButtons = LineOffset(WaveSlot) + LineHeightCurrent / 5 + LineHeightCurrent / 3
 
-                WaveSpectrumAuto(gggg).Content = "Auto"
+                WaveSpectrumAuto(WaveSlot).Content = "Auto"
 
-                WaveSpectrumAuto(gggg).Width = tspaceWide
-                WaveSpectrumAuto(gggg).FontSize = 10
+                WaveSpectrumAuto(WaveSlot).Width = tspaceWide
+                WaveSpectrumAuto(WaveSlot).FontSize = 10
 
 
-                WaveSpectrumAuto(gggg).Height = tspaceHeight
-                WaveSpectrumAuto(gggg).Padding = New Thickness(1, 0, 1, 0)
-                WaveSpectrumAuto(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
+                WaveSpectrumAuto(WaveSlot).Height = tspaceHeight
+                WaveSpectrumAuto(WaveSlot).Padding = New Thickness(1, 0, 1, 0)
+                WaveSpectrumAuto(WaveSlot).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveSpectrumAuto(gggg))
+                Form1.WaveGrid.Children.Add(WaveSpectrumAuto(WaveSlot))
                 tstartVerticalButtons += tspaceHeight + tspaceVertical
 
-                WaveSpectrumNormal(gggg).Content = "Normal"
+                WaveSpectrumNormal(WaveSlot).Content = "Normal"
 
-                WaveSpectrumNormal(gggg).Width = tspaceCenter
-                WaveSpectrumNormal(gggg).FontSize = 10
+                WaveSpectrumNormal(WaveSlot).Width = tspaceCenter
+                WaveSpectrumNormal(WaveSlot).FontSize = 10
 
 
-                WaveSpectrumNormal(gggg).Height = tspaceHeight
-                WaveSpectrumNormal(gggg).Padding = New Thickness(1, 0, 1, 0)
-                WaveSpectrumNormal(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
+                WaveSpectrumNormal(WaveSlot).Height = tspaceHeight
+                WaveSpectrumNormal(WaveSlot).Padding = New Thickness(1, 0, 1, 0)
+                WaveSpectrumNormal(WaveSlot).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveSpectrumNormal(gggg))
+                Form1.WaveGrid.Children.Add(WaveSpectrumNormal(WaveSlot))
                 tstartVerticalButtons += tspaceHeight + tspaceVertical
 
-                WaveSpectrumAverage(gggg).Content = "Average"
+                WaveSpectrumAverage(WaveSlot).Content = "Average"
 
-                WaveSpectrumAverage(gggg).Width = tspaceCenter
-                WaveSpectrumAverage(gggg).FontSize = 10
+                WaveSpectrumAverage(WaveSlot).Width = tspaceCenter
+                WaveSpectrumAverage(WaveSlot).FontSize = 10
 
 
-                WaveSpectrumAverage(gggg).Height = tspaceHeight
-                WaveSpectrumAverage(gggg).Padding = New Thickness(1, 0, 1, 0)
-                WaveSpectrumAverage(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
+                WaveSpectrumAverage(WaveSlot).Height = tspaceHeight
+                WaveSpectrumAverage(WaveSlot).Padding = New Thickness(1, 0, 1, 0)
+                WaveSpectrumAverage(WaveSlot).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveSpectrumAverage(gggg))
+                Form1.WaveGrid.Children.Add(WaveSpectrumAverage(WaveSlot))
                 tstartVerticalButtons += tspaceHeight + tspaceVertical
 
-                WaveSpectrumPeak(gggg).Content = "Peak"
+                WaveSpectrumPeak(WaveSlot).Content = "Peak"
 
-                WaveSpectrumPeak(gggg).Width = tspaceCenter
-                WaveSpectrumPeak(gggg).FontSize = 10
+                WaveSpectrumPeak(WaveSlot).Width = tspaceCenter
+                WaveSpectrumPeak(WaveSlot).FontSize = 10
 
 
-                WaveSpectrumPeak(gggg).Height = tspaceHeight
-                WaveSpectrumPeak(gggg).Padding = New Thickness(1, 0, 1, 0)
-                WaveSpectrumPeak(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
+                WaveSpectrumPeak(WaveSlot).Height = tspaceHeight
+                WaveSpectrumPeak(WaveSlot).Padding = New Thickness(1, 0, 1, 0)
+                WaveSpectrumPeak(WaveSlot).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveSpectrumPeak(gggg))
+                Form1.WaveGrid.Children.Add(WaveSpectrumPeak(WaveSlot))
 
                 ' The right column restarts two button rows down (2 × 15 + 2 × 3 = 36 px), so
                 ' Volts lines up with Average and dB with Peak.
-                tstartVerticalButtons = LineOffset(gggg) + LineHeightCurrent / 5 + LineHeightCurrent / 3 + tspaceHeight + tspaceHeight + tspaceVertical + tspaceVertical
+                tstartVerticalButtons = LineOffset(WaveSlot) + LineHeightCurrent / 5 + LineHeightCurrent / 3 + tspaceHeight + tspaceHeight + tspaceVertical + tspaceVertical
 
                 ' tspaceLeft is Integer, so adding the Double width rounds the right column's x.
                 tspaceLeft += tspaceCenter + tspaceGap
 
-                WaveSpectrumVolts(gggg).Content = "Volts"
+                WaveSpectrumVolts(WaveSlot).Content = "Volts"
 
-                WaveSpectrumVolts(gggg).Width = tspaceCenter
-                WaveSpectrumVolts(gggg).FontSize = 10
+                WaveSpectrumVolts(WaveSlot).Width = tspaceCenter
+                WaveSpectrumVolts(WaveSlot).FontSize = 10
 
 
-                WaveSpectrumVolts(gggg).Height = tspaceHeight
-                WaveSpectrumVolts(gggg).Padding = New Thickness(1, 0, 1, 0)
-                WaveSpectrumVolts(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
+                WaveSpectrumVolts(WaveSlot).Height = tspaceHeight
+                WaveSpectrumVolts(WaveSlot).Padding = New Thickness(1, 0, 1, 0)
+                WaveSpectrumVolts(WaveSlot).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveSpectrumVolts(gggg))
+                Form1.WaveGrid.Children.Add(WaveSpectrumVolts(WaveSlot))
                 tstartVerticalButtons += tspaceHeight + tspaceVertical
 
-                WaveSpectrumdB(gggg).Content = "dB"
+                WaveSpectrumdB(WaveSlot).Content = "dB"
 
-                WaveSpectrumdB(gggg).Width = tspaceCenter
-                WaveSpectrumdB(gggg).FontSize = 10
+                WaveSpectrumdB(WaveSlot).Width = tspaceCenter
+                WaveSpectrumdB(WaveSlot).FontSize = 10
 
 
-                WaveSpectrumdB(gggg).Height = tspaceHeight
-                WaveSpectrumdB(gggg).Padding = New Thickness(1, 0, 1, 0)
-                WaveSpectrumdB(gggg).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
+                WaveSpectrumdB(WaveSlot).Height = tspaceHeight
+                WaveSpectrumdB(WaveSlot).Padding = New Thickness(1, 0, 1, 0)
+                WaveSpectrumdB(WaveSlot).Margin = New Thickness(tspaceLeft, tstartVerticalButtons, 0, 0)
 
-                Form1.WaveGrid.Children.Add(WaveSpectrumdB(gggg))
+                Form1.WaveGrid.Children.Add(WaveSpectrumdB(WaveSlot))
 
             Else
 
