@@ -644,9 +644,9 @@ Partial Module Draw
         Dim frequency As Single
         Dim imaginary As Single
         Dim index As Integer
-        Dim shimtemp As Single
+        Dim PreviousMagnitude As Single
         Dim temp As Single
-        Dim hum As Double
+        Dim BinIndex As Double
         Dim Was_High As Boolean
 
         frequency = 0
@@ -672,15 +672,15 @@ Partial Module Draw
 
             'Here are instances where I need to remove spurious signals - only if I'm in a range where I know it's spurious
             If (temp > 0.0001) And (temp < 0.009) Then
-                hum = index / 2
+                BinIndex = index / 2
                 Was_High = False
-                If (hum < 4) Then
+                If (BinIndex < 4) Then
                     temp = 0.000754  'this is my noise floor
                 Else
                     If (Was_High) Then
-                        If (temp - shimtemp > 0.0003) Then
+                        If (temp - PreviousMagnitude > 0.0003) Then
 
-                            temp = (SavedVariable.SpectrumOutputBuffer(waveline, hum - 1) + SavedVariable.SpectrumOutputBuffer(waveline, hum - 2) + SavedVariable.SpectrumOutputBuffer(waveline, hum - 3)) / 3
+                            temp = (SavedVariable.SpectrumOutputBuffer(waveline, BinIndex - 1) + SavedVariable.SpectrumOutputBuffer(waveline, BinIndex - 2) + SavedVariable.SpectrumOutputBuffer(waveline, BinIndex - 3)) / 3
                         End If
                         'we have two out of range samples on a 1meg filter, something is wrong.
                     End If
@@ -688,7 +688,7 @@ Partial Module Draw
             End If
             SavedVariable.SpectrumOutputBuffer(waveline, index / 2) = temp  'divide by 2 only on the output assuming a real signal
 
-            shimtemp = temp
+            PreviousMagnitude = temp
         Next
         ' The upper half held the raw pairs and is cleared, so only bins 0 to Length / 2 - 1
         ' remain.
@@ -705,10 +705,10 @@ Partial Module Draw
     Function GetFrequencyFromIndex(waveline As Integer, index As Single) As Single
         'Here, we are going to get the frequency for an index number
         Dim frequency As Single
-        Dim orate, rate As Single
+        Dim SamplesPerSecond, rate As Single
 
-        orate = GetSampleRate(SavedVariable.Rate_Renamed)
-        rate = SavedVariable.TScale / orate
+        SamplesPerSecond = GetSampleRate(SavedVariable.Rate_Renamed)
+        rate = SavedVariable.TScale / SamplesPerSecond
 
         Dim lim As Single = 1 / rate
 
@@ -728,10 +728,10 @@ Partial Module Draw
     Function GetFrequencyFromFFTIndex(waveline As Integer, index As Single) As Single
         'Here, we are going to get the frequency for an index number
         Dim frequency As Single
-        Dim orate, rate As Single
+        Dim SamplesPerSecond, rate As Single
 
-        orate = GetSampleRate(SavedVariable.Rate_Renamed)
-        rate = SavedVariable.TScale / orate
+        SamplesPerSecond = GetSampleRate(SavedVariable.Rate_Renamed)
+        rate = SavedVariable.TScale / SamplesPerSecond
 
         Dim lim As Single = 1 / rate
         lim = lim / 2

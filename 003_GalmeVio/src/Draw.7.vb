@@ -22,9 +22,9 @@ Partial Module Draw
 
         'Not elegant but a fast way to speed up without changig the code fundamentals
         Dim Horizontal_Margin As Double = WaveGraphControl(Wave).ActualHeight * WAVELINE_INSIDE_WAVE_HORIZONTAL_MARGIN_PERCENTAGE
-        ' The high level sits at Horizontal_Margin and the low level at Vertical_Scale. For
+        ' The high level sits at Horizontal_Margin and the low level at LowLevelY. For
         ' example, a height of 100 gives a high line at 25 and a low line at 75.
-        Dim Vertical_Scale As Double = WaveGraphControl(Wave).ActualHeight - Horizontal_Margin
+        Dim LowLevelY As Double = WaveGraphControl(Wave).ActualHeight - Horizontal_Margin
 
         Dim s, e As System.Windows.Point
         s = New System.Windows.Point
@@ -58,7 +58,7 @@ Partial Module Draw
             ' The level flips on every pass, so each pass draws one horizontal run and then one
             ' vertical edge to the other level.
             If e.Y = Horizontal_Margin Then
-                s.Y = Vertical_Scale
+                s.Y = LowLevelY
             Else
                 s.Y = Horizontal_Margin
             End If
@@ -77,7 +77,7 @@ Partial Module Draw
         Dim img As New System.Windows.Controls.Image With {
             .Name = "chisq",
             .Source = bmp,
-            .Margin = New Thickness(0, Horizontal_Margin, 0, Vertical_Scale),
+            .Margin = New Thickness(0, Horizontal_Margin, 0, LowLevelY),
             .HorizontalAlignment = System.Windows.HorizontalAlignment.Left,
             .VerticalAlignment = System.Windows.VerticalAlignment.Center
         }

@@ -76,17 +76,17 @@ Partial Module Draw
     Globaldc.Close()
     Dim image_check As New DrawingImage(Globaldv.Drawing)
     image_check.Freeze()
-    Dim booda As New System.Windows.Controls.Image()
+    Dim WaveImage As New System.Windows.Controls.Image()
     ' Stretch None keeps the drawing at 1:1 so its coordinates line up with the canvas pixels.
-    booda.Stretch = System.Windows.Media.Stretch.None
-    booda.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
-    booda.VerticalAlignment = System.Windows.VerticalAlignment.Top
-    booda.Opacity = opacity
-    booda.ClipToBounds = False
-    booda.Effect = effect
-    booda.Margin = New Thickness(2, 2, 2, 2)
-    booda.SnapsToDevicePixels = True
-    booda.Source = image_check
+    WaveImage.Stretch = System.Windows.Media.Stretch.None
+    WaveImage.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
+    WaveImage.VerticalAlignment = System.Windows.VerticalAlignment.Top
+    WaveImage.Opacity = opacity
+    WaveImage.ClipToBounds = False
+    WaveImage.Effect = effect
+    WaveImage.Margin = New Thickness(2, 2, 2, 2)
+    WaveImage.SnapsToDevicePixels = True
+    WaveImage.Source = image_check
     image_check = Nothing
     Globaldc = Nothing
     Globaldv = Nothing
@@ -97,8 +97,8 @@ Partial Module Draw
 
 
     WaveGraphControl(wave).SnapsToDevicePixels = True
-    WaveGraphControl(wave).Children.Add(booda)
-    booda = Nothing
+    WaveGraphControl(wave).Children.Add(WaveImage)
+    WaveImage = Nothing
 
   End Sub
   Public Sub MakeVisualTheBackground(wave As Integer)
@@ -113,18 +113,18 @@ Partial Module Draw
     Globaldc.Close()
     Dim image_check As New DrawingImage(Globaldv.Drawing)
     image_check.Freeze()
-    Dim booda As New System.Windows.Controls.Image()
-    booda.Opacity = opacity
-    booda.SnapsToDevicePixels = True
-    booda.Effect = effect
-    booda.Source = image_check
+    Dim WaveImage As New System.Windows.Controls.Image()
+    WaveImage.Opacity = opacity
+    WaveImage.SnapsToDevicePixels = True
+    WaveImage.Effect = effect
+    WaveImage.Source = image_check
     image_check = Nothing
     Globaldc = Nothing
     Globaldv = Nothing
 
     WaveGraphControl(wave).SnapsToDevicePixels = True
-    WaveGraphControl(wave).Children.Add(booda)
-    booda = Nothing
+    WaveGraphControl(wave).Children.Add(WaveImage)
+    WaveImage = Nothing
 
   End Sub
 
@@ -183,19 +183,19 @@ Partial Module Draw
     Globaldc.Close()
     Dim image_check As New DrawingImage(Globaldv.Drawing)
     image_check.Freeze()
-    Dim booda As New System.Windows.Controls.Image
-    booda.Name = "booda"
-    booda.Opacity = opacity
-    booda.Source = image_check
-    booda.Effect = effect
-    booda.Margin = New Thickness(0, 0, 0, 0)
-    booda.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
-    booda.VerticalAlignment = System.Windows.VerticalAlignment.Top
+    Dim WaveImage As New System.Windows.Controls.Image
+    WaveImage.Name = "booda"
+    WaveImage.Opacity = opacity
+    WaveImage.Source = image_check
+    WaveImage.Effect = effect
+    WaveImage.Margin = New Thickness(0, 0, 0, 0)
+    WaveImage.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
+    WaveImage.VerticalAlignment = System.Windows.VerticalAlignment.Top
     image_check = Nothing
     Globaldc = Nothing
     Globaldv = Nothing
-    booda.IsHitTestVisible = False
-    obj.Add(booda)
+    WaveImage.IsHitTestVisible = False
+    obj.Add(WaveImage)
   End Sub
 
 
@@ -211,20 +211,20 @@ Partial Module Draw
     Globaldc.Close()
     Dim image_check As New DrawingImage(Globaldv.Drawing)
     image_check.Freeze()
-    Dim booda As New System.Windows.Controls.Image
-    booda.Name = "booda"
-    booda.Opacity = opacity
-    booda.Source = image_check
-    booda.Effect = effect
-    booda.Margin = New Thickness(0, 0, 0, 0)
-    booda.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
-    booda.VerticalAlignment = System.Windows.VerticalAlignment.Top
+    Dim WaveImage As New System.Windows.Controls.Image
+    WaveImage.Name = "booda"
+    WaveImage.Opacity = opacity
+    WaveImage.Source = image_check
+    WaveImage.Effect = effect
+    WaveImage.Margin = New Thickness(0, 0, 0, 0)
+    WaveImage.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
+    WaveImage.VerticalAlignment = System.Windows.VerticalAlignment.Top
     image_check = Nothing
     Globaldc = Nothing
     Globaldv = Nothing
     obj.Clear()
-    obj.Add(booda)
-    booda = Nothing
+    obj.Add(WaveImage)
+    WaveImage = Nothing
 
   End Sub
 
@@ -608,7 +608,7 @@ Partial Module Draw
     End If
 
     Dim bmData As BitmapData = Globalbmp(Wave).LockBits(GlobalimageRect, System.Drawing.Imaging.ImageLockMode.ReadOnly, Globalbmp(Wave).PixelFormat)
-    Dim booda As System.Windows.Controls.Image
+    Dim WaveImage As System.Windows.Controls.Image
     GlobalwriteableBitmap.WritePixels(New Int32Rect(0, 0, Globalpixelwidth, Globalpixelheight), bmData.Scan0, bmData.Stride * Globalpixelheight, bmData.Stride)
     ' After Freeze and the reset to Nothing below, a fresh WriteableBitmap has to be created
     ' before the next fast finish.
@@ -618,20 +618,20 @@ Partial Module Draw
     Globalbmp(Wave).UnlockBits(bmData)
 
 
-    booda = New System.Windows.Controls.Image
-    booda.Stretch = System.Windows.Media.Stretch.None
-    booda.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
-    booda.VerticalAlignment = System.Windows.VerticalAlignment.Top
-    booda.Source = GlobalwriteableBitmap
+    WaveImage = New System.Windows.Controls.Image
+    WaveImage.Stretch = System.Windows.Media.Stretch.None
+    WaveImage.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
+    WaveImage.VerticalAlignment = System.Windows.VerticalAlignment.Top
+    WaveImage.Source = GlobalwriteableBitmap
 
-    booda.Effect = effect
-    booda.Margin = New Thickness(0, 0, 0, 0)
-    booda.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
-    booda.VerticalAlignment = System.Windows.VerticalAlignment.Top
+    WaveImage.Effect = effect
+    WaveImage.Margin = New Thickness(0, 0, 0, 0)
+    WaveImage.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
+    WaveImage.VerticalAlignment = System.Windows.VerticalAlignment.Top
     WaveGraphControl(Wave).Children.Clear()
     WaveGraphControl(Wave).SnapsToDevicePixels = True
-    WaveGraphControl(Wave).Children.Add(booda)
-    booda = Nothing
+    WaveGraphControl(Wave).Children.Add(WaveImage)
+    WaveImage = Nothing
     GlobalwriteableBitmap = Nothing
   End Sub
 
@@ -643,21 +643,21 @@ Partial Module Draw
     End If
 
     Dim bmData As BitmapData = Globalbmp(Wave).LockBits(GlobalimageRect, System.Drawing.Imaging.ImageLockMode.ReadOnly, Globalbmp(Wave).PixelFormat)
-    Dim booda As System.Windows.Controls.Image
+    Dim WaveImage As System.Windows.Controls.Image
     GlobalwriteableBitmap.WritePixels(New Int32Rect(0, 0, Globalpixelwidth, Globalpixelheight), bmData.Scan0, bmData.Stride * Globalpixelheight, bmData.Stride)
     GlobalwriteableBitmap.Freeze()
 
     Globalbmp(Wave).UnlockBits(bmData)
 
 
-    booda = New System.Windows.Controls.Image
-    booda.Source = GlobalwriteableBitmap
+    WaveImage = New System.Windows.Controls.Image
+    WaveImage.Source = GlobalwriteableBitmap
 
-    booda.Effect = effect
+    WaveImage.Effect = effect
 
     WaveGraphControl(Wave).SnapsToDevicePixels = True
-    WaveGraphControl(Wave).Children.Add(booda)
-    booda = Nothing
+    WaveGraphControl(Wave).Children.Add(WaveImage)
+    WaveImage = Nothing
     GlobalwriteableBitmap = Nothing
 
   End Sub

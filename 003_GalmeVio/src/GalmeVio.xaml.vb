@@ -250,7 +250,7 @@ Partial Public Class MainWindow
         LAInit(6)
         OpenULDFileMenuRoutine()
     End Sub
-    Private Sub ImportULBMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
+    Private Sub ImportULDMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs)
     End Sub
 
 
@@ -289,7 +289,7 @@ Partial Public Class MainWindow
     ' Saves a section of the current Samples to the requested filename.
     ' </summary>
     Private Sub SaveBetweenCursorsMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles SaveBetweenCursorsMenu.Click
-        On Error GoTo ExitPDFButton1_Click
+        On Error GoTo ExitSaveBetweenCursors
         Dim CreatedFileName As String
         Dim FileTest As Integer
         Dim Temp5 As Byte
@@ -389,7 +389,7 @@ Partial Public Class MainWindow
             Form1.Progress.Visibility = Windows.Visibility.Visible
             NoWaitCursor()
         End If
-ExitPDFButton1_Click:
+ExitSaveBetweenCursors:
     End Sub
 
     Private Sub DeleteStickyNoteMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles DeleteStickyNoteMenu.Click

@@ -208,8 +208,8 @@ Partial Public Class MainWindow
         Filename = myDialog.FileName
 
         'Convert packets to text
-        Dim XOR7E As Byte = 0
-        s = ConvertPacketsToText(XOR7E)
+        Dim PresenterIndex As Byte = 0
+        s = ConvertPacketsToText(PresenterIndex)
 
 
         'create file
@@ -258,8 +258,8 @@ L0:
         FileOpen(2, Filename, OpenMode.Output)
 
         'Convert packets to RTF
-        Dim XOR7E As Byte = 0
-        s = ConvertPacketsToRTF(XOR7E)
+        Dim PresenterIndex As Byte = 0
+        s = ConvertPacketsToRTF(PresenterIndex)
         'write RTF to file
         PrintLine(2, s)
 
@@ -354,15 +354,15 @@ L0:
 
         Dim s As String
         Dim rtf As String
-        Dim XOR7E As Byte = 0
+        Dim PresenterIndex As Byte = 0
 
         My.Computer.Clipboard.Clear()
 
         'Convert packets to RTF and to text
-        rtf = ConvertPacketsToRTF(XOR7E)
+        rtf = ConvertPacketsToRTF(PresenterIndex)
         ' Reset to 0 so the text conversion starts from the same value as the RTF conversion.
-        XOR7E = 0
-        s = ConvertPacketsToText(XOR7E)
+        PresenterIndex = 0
+        s = ConvertPacketsToText(PresenterIndex)
 
         ' Only the plain text form is placed on the clipboard.
         My.Computer.Clipboard.SetText(s)
@@ -372,15 +372,15 @@ L0:
 
         Dim s As String
         Dim rtf As String
-        Dim XOR7E As Byte = 0
+        Dim PresenterIndex As Byte = 0
 
         My.Computer.Clipboard.Clear()
 
         'Convert packets to RTF and to text
-        rtf = ConvertPacketsToRTF(XOR7E)
+        rtf = ConvertPacketsToRTF(PresenterIndex)
         ' Reset to 0 so the text conversion starts from the same value as the RTF conversion.
-        XOR7E = 0
-        s = ConvertPacketsToText(XOR7E)
+        PresenterIndex = 0
+        s = ConvertPacketsToText(PresenterIndex)
 
         ' Only the RTF form is placed on the clipboard.
         My.Computer.Clipboard.SetText(rtf, System.Windows.Forms.TextDataFormat.Rtf)

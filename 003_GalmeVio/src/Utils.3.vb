@@ -117,7 +117,7 @@ Partial Module Utils
         Dim eofcd As Integer
         Dim counter As Byte
 
-        Dim curcur As System.Windows.Forms.Cursor
+        Dim SavedCursor As System.Windows.Forms.Cursor
 
         dlg.CheckPathExists = True
         dlg.Filter = "All Files (*.*)|*.*|CSV Files (*.csv)|*.csv"
@@ -129,7 +129,7 @@ Partial Module Utils
             eofcd = 0
             counter = 0
             fileName = dlg.FileName
-            curcur = System.Windows.Forms.Cursor.Current
+            SavedCursor = System.Windows.Forms.Cursor.Current
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             Dim i As Integer = 0
@@ -157,7 +157,7 @@ Partial Module Utils
                 OutputSampleData(fileName, TempEnd, TempStart, SavedVariable.Rate_Renamed, GetNumberOfDigitalChannels, GetNumberOfAnalogChannels, SavedVariable.TTrigger)
             End If
 
-            System.Windows.Forms.Cursor.Current = curcur
+            System.Windows.Forms.Cursor.Current = SavedCursor
         End If
 
 
@@ -178,7 +178,7 @@ err:
         Dim filerrcd As Byte
         Dim eofcd As Integer
         Dim counter As Byte
-        Dim curcur As System.Windows.Forms.Cursor
+        Dim SavedCursor As System.Windows.Forms.Cursor
 
         dlg.CheckPathExists = True
         dlg.Filter = "All Files (*.*)|*.*|CSV Files (*.csv)|*.csv"
@@ -189,11 +189,11 @@ err:
             eofcd = 0
             counter = 0
             fileName = dlg.FileName
-            curcur = System.Windows.Forms.Cursor.Current
+            SavedCursor = System.Windows.Forms.Cursor.Current
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             OutputSampleData(fileName, 0, SavedVariable.ActualNumberOfSamples - 1, SavedVariable.Rate_Renamed, GetNumberOfDigitalChannels, GetNumberOfAnalogChannels, SavedVariable.TTrigger)
 
-            System.Windows.Forms.Cursor.Current = curcur
+            System.Windows.Forms.Cursor.Current = SavedCursor
         End If
 
 
@@ -213,7 +213,7 @@ err:
         Dim filerrcd As Byte
         Dim eofcd As Integer
         Dim counter As Byte
-        Dim curcur As System.Windows.Forms.Cursor
+        Dim SavedCursor As System.Windows.Forms.Cursor
         dlg.CheckPathExists = True
         dlg.Filter = "All Files (*.*)|*.*|CSV Files (*.csv)|*.csv"
         dlg.FilterIndex = 2
@@ -223,7 +223,7 @@ err:
             eofcd = 0
             counter = 0
             fileName = dlg.FileName
-            curcur = System.Windows.Forms.Cursor.Current
+            SavedCursor = System.Windows.Forms.Cursor.Current
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             Dim TempStart As Long = SavedVariable.TXCursor
@@ -244,7 +244,7 @@ err:
 
             End If
 
-            System.Windows.Forms.Cursor.Current = curcur
+            System.Windows.Forms.Cursor.Current = SavedCursor
         End If
 
 
@@ -267,7 +267,7 @@ err:
         Dim eofcd As Integer
         Dim counter As Byte
 
-        Dim curcur As System.Windows.Forms.Cursor
+        Dim SavedCursor As System.Windows.Forms.Cursor
 
         dlg.CheckPathExists = True
         dlg.Filter = "All Files (*.*)|*.*|CSV Files (*.csv)|*.csv"
@@ -278,7 +278,7 @@ err:
             eofcd = 0
             counter = 0
             fileName = dlg.FileName
-            curcur = System.Windows.Forms.Cursor.Current
+            SavedCursor = System.Windows.Forms.Cursor.Current
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             ' These clamps write back to the shared cursor values, so the cursors themselves are
@@ -390,7 +390,7 @@ err:
                 If (Not ListenumDecode(foundbus, foundchan).MoveNext) Then eofdecode(foundbus, foundchan) = True
             End While
             FileClose(1)
-            System.Windows.Forms.Cursor.Current = curcur
+            System.Windows.Forms.Cursor.Current = SavedCursor
         End If
 
 
@@ -494,7 +494,7 @@ err:
         Dim eofcd As Integer
         Dim counter As Byte
 
-        Dim curcur As System.Windows.Forms.Cursor
+        Dim SavedCursor As System.Windows.Forms.Cursor
 
         dlg.CheckPathExists = True
         dlg.Filter = "All Files (*.*)|*.*|CSV Files (*.csv)|*.csv"
@@ -505,7 +505,7 @@ err:
             eofcd = 0
             counter = 0
             fileName = dlg.FileName
-            curcur = System.Windows.Forms.Cursor.Current
+            SavedCursor = System.Windows.Forms.Cursor.Current
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             If (SavedVariable.TXCursor < 0) Then SavedVariable.TXCursor = 0
@@ -592,7 +592,7 @@ err:
                 If (Not ListenumDecode(foundbus, foundchan).MoveNext) Then eofdecode(foundbus, foundchan) = True
             End While
             FileClose(1)
-            System.Windows.Forms.Cursor.Current = curcur
+            System.Windows.Forms.Cursor.Current = SavedCursor
         End If
 
 

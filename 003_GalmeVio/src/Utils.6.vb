@@ -373,25 +373,25 @@ Partial Module Utils
         Dim S As Integer
         Dim TestPixel As Double
         Dim IsSame As Integer
-        Dim ILoser As Double
-        Dim INoser As Double
+        Dim LeftPixel As Double
+        Dim RightPixel As Double
         Dim NextSample As Long
         Dim LastSample As Long
         Dim ZeroSample As Long
-        Dim PXX As Integer
+        Dim CursorPixel As Integer
 
         SnapInc = SavedVariable.TScale * 20 ' about 20 pixels on either side of cursor
         S = LoggedData(X) And &HFFFF ' look at this sample
         ZeroSample = 0
         LastSample = SavedVariable.ActualNumberOfSamples
-        PXX = PixelGivenSample(X)
-        ILoser = PXX - 20
-        INoser = PXX + 20
+        CursorPixel = PixelGivenSample(X)
+        LeftPixel = CursorPixel - 20
+        RightPixel = CursorPixel + 20
         ' If all 16 channels are constant within 20 pixels either side, there is no edge to snap
         ' to and X is returned unchanged.
         For I As Integer = 0 To 15
-            IsSame = GetPixelMap((I), (ILoser))
-            For TestPixel = ILoser To INoser
+            IsSame = GetPixelMap((I), (LeftPixel))
+            For TestPixel = LeftPixel To RightPixel
                 If GetPixelMap((I), (TestPixel)) <> IsSame Then GoTo CheckNext
             Next TestPixel
         Next I

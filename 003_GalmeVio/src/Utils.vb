@@ -305,7 +305,7 @@ Partial Module Utils
 
     Function CalcUniqueColor(ByRef str_Renamed As String) As System.Windows.Media.Brush
         Dim Cval As Integer
-        Dim intCRC32Polynomial As Integer
+        Dim crc32Register As Integer
         Dim s As Short
         Dim Limit As Integer
         Dim Min As Integer
@@ -313,20 +313,20 @@ Partial Module Utils
         Dim g As Integer
         Dim b As Integer
 
-        intCRC32Polynomial = -1
+        crc32Register = -1
         Dim I As Integer
         For I = 1 To Len(str_Renamed)
             ' And binds tighter than Xor, so this is (low byte of CRC) Xor character code.
-            s = intCRC32Polynomial And 255 Xor Asc(Mid(str_Renamed, I, 1))
+            s = crc32Register And 255 Xor Asc(Mid(str_Renamed, I, 1))
             ' Reflected CRC-32 shift right by 8. The And -256 then \ &H100 on a signed Integer
             ' sign-extends, so &HFFFFFF clears the top byte.
-            intCRC32Polynomial = (intCRC32Polynomial And -256) \ &H100 And &HFFFFFF
-            intCRC32Polynomial = intCRC32Polynomial Xor crc32Table(CInt(s))
+            crc32Register = (crc32Register And -256) \ &H100 And &HFFFFFF
+            crc32Register = crc32Register Xor crc32Table(CInt(s))
         Next I
 
         ' The same string always gives the same colour. An empty string leaves the CRC at -1, so
         ' Cval is 0 and the colour is black.
-        Cval = Not (intCRC32Polynomial)
+        Cval = Not (crc32Register)
         b = Cval And 255
         g = (Cval / 256) And 255
         r = (Cval / 256 ^ 2) And 255
@@ -353,7 +353,7 @@ Partial Module Utils
 
     Function CalcUniqueColorDrawing(ByRef str_Renamed As String) As System.Drawing.Color
         Dim Cval As Integer
-        Dim intCRC32Polynomial As Integer
+        Dim crc32Register As Integer
         Dim s As Short
         Dim Limit As Integer
         Dim Min As Integer
@@ -361,15 +361,15 @@ Partial Module Utils
         Dim g As Integer
         Dim b As Integer
 
-        intCRC32Polynomial = -1
+        crc32Register = -1
         Dim I As Integer
         For I = 1 To Len(str_Renamed)
-            s = intCRC32Polynomial And 255 Xor Asc(Mid(str_Renamed, I, 1))
-            intCRC32Polynomial = (intCRC32Polynomial And -256) \ &H100 And &HFFFFFF
-            intCRC32Polynomial = intCRC32Polynomial Xor crc32Table(CInt(s))
+            s = crc32Register And 255 Xor Asc(Mid(str_Renamed, I, 1))
+            crc32Register = (crc32Register And -256) \ &H100 And &HFFFFFF
+            crc32Register = crc32Register Xor crc32Table(CInt(s))
         Next I
 
-        Cval = Not (intCRC32Polynomial)
+        Cval = Not (crc32Register)
         b = Cval And 255
         g = (Cval / 256) And 255
         r = (Cval / 256 ^ 2) And 255
