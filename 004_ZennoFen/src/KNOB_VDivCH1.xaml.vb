@@ -82,7 +82,7 @@ Partial Public Class Knob_VDivCH1
 
     ' Returns mouse pos in reference to the image
     Public Function CalculatePointerInDegrees(ByVal pt As Point) As Double
-        Dim Deg As Double
+        Dim Rad As Double
         Dim dx As Double = pt.X - Me.ActualWidth / 2
         ' Screen Y grows downward, so this is flipped to make 0 degrees point up, with clockwise
         ' positive.
@@ -92,11 +92,11 @@ Partial Public Class Knob_VDivCH1
             dy = 0.001
             If Math.Abs(dy) < 0 Then dy = -0.01
         End If
-        Deg = Math.Atan(dx / dy)
+        Rad = Math.Atan(dx / dy)
         ' Pointer positions below the center map to 90..270 degrees, and the next lines wrap them
         ' into -180..180.
-        If dy < 0 Then Deg += Math.PI
-        Dim Angle As Double = Deg * 360 / 2 / Math.PI
+        If dy < 0 Then Rad += Math.PI
+        Dim Angle As Double = Rad * 360 / 2 / Math.PI
         If Angle > 180 Then Angle -= 360
         Return Angle
     End Function

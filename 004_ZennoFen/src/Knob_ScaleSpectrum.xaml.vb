@@ -25,29 +25,29 @@ Partial Public Class Knob_ScaleSpectrum
     Private Sub CompositionTarget_Rendering(ByVal sender As Object, ByVal e As System.EventArgs)
         'Animates the knob.
         Static SliderActualAngle As Integer = 0
-        ' Target is the angle currently drawn and persists between frames. Angle is where the dial
+        ' ShownAngle is the angle currently drawn and persists between frames. Angle is where the dial
         ' should end up.
-        Static Target As Double = 0
-        If Target = Angle Then
+        Static ShownAngle As Double = 0
+        If ShownAngle = Angle Then
             Exit Sub
         End If
 
-        Dim Delta As Double = System.Math.Abs(Target - Angle)
+        Dim Delta As Double = System.Math.Abs(ShownAngle - Angle)
         ' Each frame halves the remaining gap, e.g. 40, 20, 10, 5, 2.5, 1.25. It then lands
         ' exactly and detaches.
-        If System.Math.Abs(Target - Angle) < 2 Then
+        If System.Math.Abs(ShownAngle - Angle) < 2 Then
             'set actual angle to angle, stop animation
-            Target = Angle
+            ShownAngle = Angle
             StopAnimating()
         Else
             'reduce the loop, delta with some  factor,
-            If Target < Angle Then
-                Target += Delta * 0.5
+            If ShownAngle < Angle Then
+                ShownAngle += Delta * 0.5
             Else
-                Target -= Delta * 0.5
+                ShownAngle -= Delta * 0.5
             End If
         End If
-        SetActualAngle(Target)
+        SetActualAngle(ShownAngle)
     End Sub
     '------------------------------------------------------------------------------------------------------------------
 
@@ -95,9 +95,9 @@ Partial Public Class Knob_ScaleSpectrum
         Angle = System.Math.Atan(OppSide / AdjSide)
         ' Atan covers only -90..90, so points below the centre need 180 added before the wrap.
         If AdjSide < 0 Then Angle += Math.PI
-        Dim AngleDeposit As Double = (Angle * 360) / 2 / Math.PI
-        If AngleDeposit > 180 Then AngleDeposit -= 360
-        Return AngleDeposit
+        Dim AngleDegrees As Double = (Angle * 360) / 2 / Math.PI
+        If AngleDegrees > 180 Then AngleDegrees -= 360
+        Return AngleDegrees
     End Function
     '------------------------------------------------------------------------------------------------------------------
     Public Function SnapAngleToSector(ByVal tAngle As Double) As Integer

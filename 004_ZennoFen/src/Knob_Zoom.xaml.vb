@@ -74,27 +74,27 @@ Partial Public Class Knob_Zoom
 #Region " ANIMATION "
 
     Private Sub CompositionTarget_Rendering(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ' Static locals are kept per instance between frames; AngleSharpOffset is the angle
+        ' Static locals are kept per instance between frames; ShownAngle is the angle
         ' currently drawn.
         Static LocalFrame As Integer = 0
-        Static AngleSharpOffset As Double = 0
+        Static ShownAngle As Double = 0
 
-        If AngleSharpOffset = Angle Then Return
+        If ShownAngle = Angle Then Return
 
-        Dim Offset As Double = Math.Abs(AngleSharpOffset - Angle)
+        Dim Offset As Double = Math.Abs(ShownAngle - Angle)
 
         ' Each frame halves the gap and snaps once under 2 degrees: 0 toward 30 runs 15, 22.5,
         ' 26.25, 28.125, then 30.
-        If Math.Abs(AngleSharpOffset - Angle) < 2 Then
-            AngleSharpOffset = Angle
+        If Math.Abs(ShownAngle - Angle) < 2 Then
+            ShownAngle = Angle
             StopAnimating()
-        ElseIf AngleSharpOffset < Angle Then
-            AngleSharpOffset += Offset * 0.5
+        ElseIf ShownAngle < Angle Then
+            ShownAngle += Offset * 0.5
         Else
-            AngleSharpOffset -= Offset * 0.5
+            ShownAngle -= Offset * 0.5
         End If
 
-        SetActualAngle(AngleSharpOffset)
+        SetActualAngle(ShownAngle)
     End Sub
 
     Public Sub StartAnimating()
@@ -134,22 +134,22 @@ Partial Public Class Knob_Zoom
 
         ' Degrees run clockwise from 12 o'clock, centre at half the control's size, so pt must be
         ' in the control's own coordinates.
-        Dim AdjacentLength As Double = pt.X - Me.ActualWidth / 2
-        Dim OppositeLength As Double = Me.ActualHeight / 2 - pt.Y
+        Dim OppositeLength As Double = pt.X - Me.ActualWidth / 2
+        Dim AdjacentLength As Double = Me.ActualHeight / 2 - pt.Y
 
         Const Threshold As Double = 0.001
         ' Keeps the division finite; points level with the centre count as just above it, near
         ' plus or minus 90 degrees.
-        If Math.Abs(OppositeLength) < Threshold Then
-            OppositeLength = Threshold
-            If Math.Abs(OppositeLength) < 0 Then
-                OppositeLength = -0.01
+        If Math.Abs(AdjacentLength) < Threshold Then
+            AdjacentLength = Threshold
+            If Math.Abs(AdjacentLength) < 0 Then
+                AdjacentLength = -0.01
             End If
         End If
 
-        AngleRadians = Math.Atan(AdjacentLength / OppositeLength)
+        AngleRadians = Math.Atan(OppositeLength / AdjacentLength)
 
-        If OppositeLength < 0 Then AngleRadians += Math.PI
+        If AdjacentLength < 0 Then AngleRadians += Math.PI
 
         Dim AngleDegrees As Double = AngleRadians * 360 / 2 / Math.PI
 
