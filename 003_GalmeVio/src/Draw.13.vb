@@ -607,7 +607,7 @@ Partial Module Draw
         ' Waves 0 to 31 are checked, so WaveInUse and BusType need at least 32 entries.
         For Wave = 0 To 31
             If SavedVariable.WaveInUse(Wave) = False Then Continue For
-            If SavedVariable.BusType(Wave) <> NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(Wave) <> 100 Then
                 DrawCursorsWave(Wave)
             End If
 

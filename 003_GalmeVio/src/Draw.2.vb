@@ -159,14 +159,14 @@ Partial Module Draw
         StickyNoteDisplayCanvas.Height = Form1.WholeThing.ActualHeight
 
         ' WavelineHeight is a multiplier of the base line height. Bus types 0 and any unlisted
-        ' type get 1; 6, 12, 4 and 11 get 2; NAME_CONTROL_WIDTH, 300 and 202 get 8. The table
+        ' type get 1; 6, 12, 4 and 11 get 2; 100, 300 and 202 get 8. The table
         ' covers 33 entries, while the row loops below only read 0 to 31.
         For lk = 0 To 32
             WavelineHeight(lk) = 1
 
             If SavedVariable.BusType(lk) = 0 Then
                 WavelineHeight(lk) = 1
-            ElseIf SavedVariable.BusType(lk) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(lk) = 100 Then
 
                 WavelineHeight(lk) = 8
             ElseIf SavedVariable.BusType(lk) = 300 Then
@@ -377,7 +377,7 @@ Partial Module Draw
                 End If
 
 
-            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(WaveSlot) = 100 Then
                 ' Bit 1 selects channel 1 (colour 16) and bit 2 channel 2 (colour 17). When both
                 ' bits are set, channel 1's colour wins. When neither is set, no colour is
                 ' assigned in this branch.
@@ -513,7 +513,7 @@ Partial Module Draw
                     WaveLabelControl(WaveSlot).Content = SavedVariable.SignalNameOnPod(SavedVariable.WaveSignals(WaveSlot))
                 End If
 
-            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(WaveSlot) = 100 Then
                 WaveLabelControl(WaveSlot).Content = "~"
             ElseIf SavedVariable.BusType(WaveSlot) = 3 Then
                 WaveLabelControl(WaveSlot).Content = "I2C"
@@ -542,7 +542,7 @@ Partial Module Draw
                 WaveLabelControl(WaveSlot).Content = "PAR"
             ElseIf SavedVariable.BusType(WaveSlot) = 7 Then
                 WaveLabelControl(WaveSlot).Content = "SM"
-            ElseIf SavedVariable.BusType(WaveSlot) = GRAPH_LEFT_OFFSET Then
+            ElseIf SavedVariable.BusType(WaveSlot) = 200 Then
                 WaveLabelControl(WaveSlot).Content = ""
             ElseIf SavedVariable.BusType(WaveSlot) = 202 Then
                 WaveLabelControl(WaveSlot).Content = "GRA"
@@ -694,7 +694,7 @@ Partial Module Draw
                 Else
                     WaveNameControl(WaveSlot).Text = SavedVariable.SignalNameOnScreen(SavedVariable.WaveSignals(WaveSlot))
                 End If
-            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(WaveSlot) = 100 Then
                 WaveNameControl(WaveSlot).Text = SavedVariable.WaveName(WaveSlot)
             Else
                 WaveNameControl(WaveSlot).Text = SavedVariable.WaveName(WaveSlot)
@@ -709,10 +709,10 @@ Partial Module Draw
 
             LogTime("SEARCH LEFT BUTTON")
             ' The search buttons are placed only when licensed and only on protocol rows (not type
-            ' 0 or NAME_CONTROL_WIDTH). They sit side by side at x 174 and 187, 13 px each,
+            ' 0 or 100). They sit side by side at x 174 and 187, 13 px each,
             ' vertically centred. For example, with a 41 px row the top is offset + 10.5.
             If CheckLicense = True Then
-                If SavedVariable.BusType(WaveSlot) <> 0 And SavedVariable.BusType(WaveSlot) <> NAME_CONTROL_WIDTH Then
+                If SavedVariable.BusType(WaveSlot) <> 0 And SavedVariable.BusType(WaveSlot) <> 100 Then
                     WaveSearchLeftControl(WaveSlot).Visibility = Windows.Visibility.Hidden
 
                     WaveSearchLeftControl(WaveSlot).Width = 13
@@ -727,7 +727,7 @@ Partial Module Draw
 
                 LogTime("SEARCH Right BUTTON")
 
-                If SavedVariable.BusType(WaveSlot) <> 0 And SavedVariable.BusType(WaveSlot) <> NAME_CONTROL_WIDTH Then
+                If SavedVariable.BusType(WaveSlot) <> 0 And SavedVariable.BusType(WaveSlot) <> 100 Then
 
 
                     WaveSearchRightControl(WaveSlot).Visibility = Windows.Visibility.Hidden
@@ -835,7 +835,7 @@ Partial Module Draw
             WaveTriggerControl(WaveSlot).Padding = New Thickness(0)
             Form1.WaveGrid.Children.Add(WaveTriggerControl(WaveSlot))
 
-            ' The trigger button shows on single-signal type 0 rows, and on NAME_CONTROL_WIDTH
+            ' The trigger button shows on single-signal type 0 rows, and on type 100
             ' rows only when licensed, where it moves to 5 px below the row top. Every other case
             ' keeps the Hidden set above.
             If SavedVariable.BusType(WaveSlot) = 0 Then
@@ -852,7 +852,7 @@ Partial Module Draw
                 Else
                     WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Visible
                 End If
-            ElseIf SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+            ElseIf SavedVariable.BusType(WaveSlot) = 100 Then
                 If CheckLicense = True Then
 
                     WaveTriggerControl(WaveSlot).Visibility = Windows.Visibility.Visible
@@ -943,7 +943,7 @@ Partial Module Draw
             ' knobs at three fifths, each one third of the row height tall. The knobs sit at x 40
             ' and 106.5 (40 + 66.5). For a 201 px row: channel 1 at +40.2, channel 2 at +120.6,
             ' each 67 px tall.
-            If SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(WaveSlot) = 100 Then
 
                 Dim analog_grid As Primitives.UniformGrid
 
@@ -1054,7 +1054,7 @@ Partial Module Draw
 
             WaveVoltsOffsetControl(WaveSlot).Visibility = Windows.Visibility.Hidden
             ' The trigger level slider is set up only when licensed, is added to every row, and is
-            ' shown only on NAME_CONTROL_WIDTH rows. It is h/2 tall starting at h/4, so it is
+            ' shown only on type 100 rows. It is h/2 tall starting at h/4, so it is
             ' centred on the row. Unlicensed, it stays Hidden and is not added.
             If CheckLicense = True Then
 
@@ -1090,7 +1090,7 @@ Partial Module Draw
 
                 Form1.WaveGrid.Children.Add(WaveVoltsOffsetControl(WaveSlot))
 
-                If SavedVariable.BusType(WaveSlot) = NAME_CONTROL_WIDTH Then
+                If SavedVariable.BusType(WaveSlot) = 100 Then
                     WaveVoltsOffsetControl(WaveSlot).Visibility = Windows.Visibility.Visible
 
                 Else

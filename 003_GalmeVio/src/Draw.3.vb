@@ -21,10 +21,10 @@ Partial Module Draw
         Dim i1 As Integer
         Dim WaveIndex As Integer
 
-        ' The first waveline whose BusType equals NAME_CONTROL_WIDTH (100) is the one redrawn. If
+        ' The first waveline whose BusType is 100 is the one redrawn. If
         ' none matches, WaveIndex stays 0.
         For i1 = 0 To 31
-            If SavedVariable.BusType(i1) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(i1) = 100 Then
                 WaveIndex = i1
                 Exit For
             End If
@@ -110,7 +110,7 @@ Partial Module Draw
         If Arranging Then Exit Sub
         SavedVariable.CH1LeftPosition -= Delta
         For i1 = 0 To 31
-            If SavedVariable.BusType(i1) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(i1) = 100 Then
                 WaveIndex = i1
                 Exit For
             End If
@@ -126,7 +126,7 @@ Partial Module Draw
         SavedVariable.CH2LeftPosition -= Delta
 
         For i1 = 0 To 31
-            If SavedVariable.BusType(i1) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(i1) = 100 Then
                 WaveIndex = i1
                 Exit For
             End If
@@ -340,7 +340,7 @@ Partial Module Draw
         Dim WaveIndex As Integer
 
         For i1 = 0 To 31
-            If SavedVariable.BusType(i1) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(i1) = 100 Then
                 WaveIndex = i1
                 Exit For
             End If
@@ -610,7 +610,7 @@ Partial Module Draw
         End If
 
         For i1 = 0 To 31
-            If SavedVariable.BusType(i1) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(i1) = 100 Then
                 WaveIndex = i1
                 Exit For
             End If
@@ -690,7 +690,7 @@ Partial Module Draw
                         ' index.
                         SavedVariable.SignalNameOnScreen(SavedVariable.WaveSignals(i1)) = WaveNameControl(i1).Text
                     End If
-                ElseIf SavedVariable.BusType(i1) = NAME_CONTROL_WIDTH Then
+                ElseIf SavedVariable.BusType(i1) = 100 Then
                     SavedVariable.WaveName(i1) = WaveNameControl(i1).Text
                 Else
                     SavedVariable.WaveName(i1) = WaveNameControl(i1).Text

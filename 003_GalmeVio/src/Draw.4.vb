@@ -330,7 +330,7 @@ Partial Module Draw
         Dim elm As Element
 
         '///first, we need to find out where the cursor is
-        cx = Form1.PaintGrid.ActualWidth * OUTER_GLOW_DEFAULT
+        cx = Form1.PaintGrid.ActualWidth * 0.8
         testx = Utils.SampleGivenPixel(cx)
 
         ldx = SavedVariable.TCenterSample                               'center sample in sample index
@@ -764,10 +764,10 @@ Partial Module Draw
 
         SetBrushes(System.Windows.Media.Brushes.DimGray, System.Windows.Media.Brushes.DimGray, 1)
         If dBOn = True Then
-            ' GRAPH_LEFT_OFFSET (200) serves here as the dB range. Lines are drawn every 10 from
+            ' The dB range is 200. Lines are drawn every 10 from
             ' +200 to -200, 41 in all, using the same mapping as SpectrumPointToYPixel so the grid
             ' lines up with the trace.
-            For dBLevel = GRAPH_LEFT_OFFSET To -GRAPH_LEFT_OFFSET Step -10
+            For dBLevel = 200 To -200 Step -10
                 line = (WaveGraphControl(waveline).ActualHeight / 2) - ((dBLevel - SavedVariable.SpectrumAnalyzerVOffset(waveline)) * SavedVariable.SpectrumAnalyzerVScale(waveline))
                 ' Horizontal lines span the whole PaintGrid width, not just this graph's width.
                 DrawLine(0, line, Form1.PaintGrid.ActualWidth, line)       'Here, we're going to use the main Left edge as the all beginning
@@ -784,7 +784,7 @@ Partial Module Draw
         'Second, draw the numbers
         SetBrushes(System.Windows.Media.Brushes.White, System.Windows.Media.Brushes.White, 1)
         If dBOn = True Then
-            For dBLevel = GRAPH_LEFT_OFFSET To -GRAPH_LEFT_OFFSET Step -10
+            For dBLevel = 200 To -200 Step -10
                 line = (WaveGraphControl(waveline).ActualHeight / 2) - ((dBLevel - SavedVariable.SpectrumAnalyzerVOffset(waveline)) * SavedVariable.SpectrumAnalyzerVScale(waveline))
                 ' Line is an Integer, so y is rounded. The -6 roughly centres 12-point text on its
                 ' line.

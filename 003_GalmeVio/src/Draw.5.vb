@@ -521,7 +521,7 @@ Partial Module Draw
             End If
             VOLTS = VoltsGivenADCCount(ScopeMaxStore(activechan, x), activechan)
             ' Only this bus type sets cursors on a click; every other graph zooms instead.
-            If SavedVariable.BusType(index) = NAME_CONTROL_WIDTH Then
+            If SavedVariable.BusType(index) = 100 Then
                 If butt = 1 Then
                     ' A left click sets the X cursor and Y1 to the voltage of the chosen trace at
                     ' this column.

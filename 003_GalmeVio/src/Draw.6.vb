@@ -79,7 +79,7 @@ Partial Module Draw
 				End If
 
 				' Rows of this bus type can pan in time and shift vertically in the same move.
-				If Globals.SavedVariable.BusType(index) = NAME_CONTROL_WIDTH Then
+				If Globals.SavedVariable.BusType(index) = 100 Then
 					change = Globals.WaveOriginalY - y
 
 					If Math.Abs(Globals.WaveOriginalY - y) >= 2 Then
@@ -175,7 +175,7 @@ Partial Module Draw
 
 			' Only these four bus types get hover measurements; any other type is only
 			' highlighted.
-			If Globals.SavedVariable.BusType(index) = 0 OrElse Globals.SavedVariable.BusType(index) = 300 OrElse Globals.SavedVariable.BusType(index) = NAME_CONTROL_WIDTH OrElse _
+			If Globals.SavedVariable.BusType(index) = 0 OrElse Globals.SavedVariable.BusType(index) = 300 OrElse Globals.SavedVariable.BusType(index) = 100 OrElse _
 			 Globals.SavedVariable.BusType(index) = 202 Then
 				If Globals.SavedVariable.BusType(index) = 0 Then
 					If Not Globals.SavedConfig.MeasurementsExpanded Then Return
@@ -394,7 +394,7 @@ Partial Module Draw
 					DrawInstaMeasureTextWave(index, RxControlPanel.GetFreqStr(freq), x + 10, SpectrumPointToYPixel(index, pixel) - 12, 12, Brushes.White)
 
 					FinishDrawingInstaMeasureWave(index, 1, Nothing)
-				ElseIf Globals.SavedVariable.BusType(index) = NAME_CONTROL_WIDTH Then
+				ElseIf Globals.SavedVariable.BusType(index) = 100 Then
 					Dim pos As Single
 					Dim voltsperdiv As Single
 					Dim channel As Integer

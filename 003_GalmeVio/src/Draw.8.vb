@@ -248,11 +248,10 @@ Partial Module Draw
                     DrawTextWave(cc, tempstr + "/div", 10, 10, 12, New System.Windows.Media.SolidColorBrush(myColor))
                     DrawTextWave(cc, Cursorstr, 10, 30, 12, New System.Windows.Media.SolidColorBrush(myColor))
                     If Globals.SavedVariable.TriggerSetting(cc) = 3 Then
-                        ' GRAPH_CONTROL_WIDTH (50) serves as the y of a third text row, below the
-                        ' rows at 10 and 30.
-                        DrawTextWave(cc, "Fall " + (tempstr), 10, GRAPH_CONTROL_WIDTH, 12, New System.Windows.Media.SolidColorBrush(myColor))
+                        ' 50 is the y of a third text row, below the rows at 10 and 30.
+                        DrawTextWave(cc, "Fall " + (tempstr), 10, 50, 12, New System.Windows.Media.SolidColorBrush(myColor))
                     ElseIf Globals.SavedVariable.TriggerSetting(cc) = 2 Then
-                        DrawTextWave(cc, "Rise " + (tempstr), 10, GRAPH_CONTROL_WIDTH, 12, New System.Windows.Media.SolidColorBrush(myColor))
+                        DrawTextWave(cc, "Rise " + (tempstr), 10, 50, 12, New System.Windows.Media.SolidColorBrush(myColor))
                     End If
                 End If
                 If (Globals.SavedVariable.WaveSignals(cc) And 2) Then
@@ -289,9 +288,9 @@ Partial Module Draw
                     ' Channel 2 uses trigger settings 4 for rise and 5 for fall. Channel 1 uses 2
                     ' and 3.
                     If Globals.SavedVariable.TriggerSetting(cc) = 5 Then
-                        DrawTextWave(cc, "Fall " + (tempstr), CInt(Form1.PaintGrid.ActualWidth - 80), GRAPH_CONTROL_WIDTH, 12, New System.Windows.Media.SolidColorBrush(myColor))
+                        DrawTextWave(cc, "Fall " + (tempstr), CInt(Form1.PaintGrid.ActualWidth - 80), 50, 12, New System.Windows.Media.SolidColorBrush(myColor))
                     ElseIf Globals.SavedVariable.TriggerSetting(cc) = 4 Then
-                        DrawTextWave(cc, "Rise " + (tempstr), CInt(Form1.PaintGrid.ActualWidth - 80), GRAPH_CONTROL_WIDTH, 12, New System.Windows.Media.SolidColorBrush(myColor))
+                        DrawTextWave(cc, "Rise " + (tempstr), CInt(Form1.PaintGrid.ActualWidth - 80), 50, 12, New System.Windows.Media.SolidColorBrush(myColor))
                     End If
                 End If
                 FinishDrawingWaveLeave(cc, 1, Nothing)
