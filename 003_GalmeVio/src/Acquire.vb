@@ -664,8 +664,8 @@ Public Module Acquire
         Dim MinVal As Double
         Dim MaxVal As Double
         ' Volts to DAC counts at 172 counts per 2.8 V. Example: 1.4 V gives 86.
-        MinVal = MinVolts * 172 / 2.8
-        MaxVal = MaxVolts * 172 / 2.8
+        MinVal = MinVolts * TickAt2V8 / 2.8
+        MaxVal = MaxVolts * TickAt2V8 / 2.8
         ' I2C device &H1C: register 5 holds ticks per cycle, registers 1-4 hold the clock divider
         ' high byte first, and the wave table starts at register 12.
         WriteI2C(&H1C, 5, TicksPerCycle)
@@ -692,8 +692,8 @@ Public Module Acquire
         'This function calculates the voltage at each point in the cycle and 
         'loads it into the PSoC
         VoltRange = MaxVolts - MinVolts
-        MaxVal = VoltRange * 172 / 2.8
-        MinVal = MinVolts * 172 / 2.8
+        MaxVal = VoltRange * TickAt2V8 / 2.8
+        MinVal = MinVolts * TickAt2V8 / 2.8
 
         WriteI2C(&H1C, 5, TicksPerCycle)
         WriteI2C(&H1C, 1, (ClockDiv >> 24) And 255)
@@ -714,8 +714,8 @@ Public Module Acquire
         'This function calculates the voltage at each point in the cycle and 
         'loads it into the PSoC
         VoltRange = MaxVolts - MinVolts
-        MaxVal = VoltRange * 172 / 2.8
-        MinVal = MinVolts * 172 / 2.8
+        MaxVal = VoltRange * TickAt2V8 / 2.8
+        MinVal = MinVolts * TickAt2V8 / 2.8
 
         WriteI2C(&H1C, 5, TicksPerCycle)
         WriteI2C(&H1C, 1, (ClockDiv >> 24) And 255)
@@ -751,8 +751,8 @@ Public Module Acquire
         'This function calculates the voltage at each point in the cycle and 
         'loads it into the PSoC
         VoltRange = MaxVolts - MinVolts
-        MaxVal = VoltRange * 172 / 2.8
-        MinVal = MinVolts * 172 / 2.8
+        MaxVal = VoltRange * TickAt2V8 / 2.8
+        MinVal = MinVolts * TickAt2V8 / 2.8
 
         WriteI2C(&H1C, 5, TicksPerCycle)
         WriteI2C(&H1C, 1, (ClockDiv >> 24) And 255)
@@ -774,7 +774,7 @@ Public Module Acquire
         ' 2.8 ≈ 36.9.
         V = 2.0 - Thresh
         Dim Val As Double
-        Val = V * 172 / 2.8
+        Val = V * TickAt2V8 / 2.8
         WriteI2C(&H1C, 0, Val)
         SavedVariable.DigitalLogicThreshold = Thresh
         Form1.DACSlider2.Value = Thresh

@@ -490,7 +490,7 @@ Partial Module Draw
             ' is held at 14.
             nf = LineHeight / 2.5
 
-            If nf > 14 Then nf = 14
+            If nf > FONT_MAX Then nf = FONT_MAX
 
             WaveLabelControl(WaveSlot).FontSize = nf
 
@@ -677,7 +677,7 @@ Partial Module Draw
             ' CInt rounds half to even, so a LineHeight of 25 gives 12.5, which becomes 12, and a
             ' LineHeight of 27 gives 13.5, which becomes 14.
             nf = LineHeight / 2
-            If nf > 14 Then nf = 14
+            If nf > FONT_MAX Then nf = FONT_MAX
             WaveNameControl(WaveSlot).FontSize = CInt(nf)
 
             If SavedVariable.BusType(WaveSlot) = 0 Then

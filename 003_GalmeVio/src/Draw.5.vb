@@ -31,11 +31,11 @@ Partial Module Draw
 
         'Clear the spectrum output buffer
         count = 1
-        For i = 0 To 4095
+        For i = 0 To MAX_SPECTRUM_SAMPLES - 1
             SavedVariable.SpectrumOutputBuffer(waveline, i) = 0
         Next
         i = 1
-        Do While i <= 4096
+        Do While i <= MAX_SPECTRUM_SAMPLES
             ' Widths above 4096 still cap count at 4096, the size cleared above.
             If i < Form1.PaintGrid.ActualWidth Then 'largest power of two below the window width
                 count = i

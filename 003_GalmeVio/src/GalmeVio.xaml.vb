@@ -104,7 +104,7 @@ Partial Public Class MainWindow
     Private Sub DeleteMarkerMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles DeleteMarkerMenu.Click
         Dim MarkerCount As Integer
         For MarkerCount = 0 To 99
-            If (SavedVariable.MarkerDirection(MarkerCount) And 65280) <> 512 Then SavedVariable.MarkerOn(MarkerCount) = 0
+            If (SavedVariable.MarkerDirection(MarkerCount) And MARKER_TYPE_MASK) <> MARKER_TYPE_STICKY Then SavedVariable.MarkerOn(MarkerCount) = 0
         Next MarkerCount
         DrawWaves()
     End Sub
@@ -142,7 +142,7 @@ Partial Public Class MainWindow
                 SavedVariable.MarkerWave(MarkerNumber) = 100
                 SavedVariable.MarkerOn(MarkerNumber) = True
                 SavedVariable.MarkerPosition(MarkerNumber) = 100
-                SavedVariable.MarkerDirection(MarkerNumber) = 512
+                SavedVariable.MarkerDirection(MarkerNumber) = MARKER_TYPE_STICKY
                 SavedVariable.MarkerText(MarkerNumber) = "Click to Edit Text"
                 Exit For
             End If
@@ -158,7 +158,7 @@ Partial Public Class MainWindow
                 SavedVariable.MarkerWave(MarkerNumber) = 0
                 SavedVariable.MarkerOn(MarkerNumber) = True
                 SavedVariable.MarkerPosition(MarkerNumber) = 100
-                SavedVariable.MarkerDirection(MarkerNumber) = &H300
+                SavedVariable.MarkerDirection(MarkerNumber) = MARKER_TYPE_SMART
                 SavedVariable.MarkerText(MarkerNumber) = "Click to Edit Text"
                 Exit For
             End If
@@ -395,7 +395,7 @@ ExitSaveBetweenCursors:
     Private Sub DeleteStickyNoteMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles DeleteStickyNoteMenu.Click
         Dim MarkerCount As Integer
         For MarkerCount = 0 To 99
-            If (SavedVariable.MarkerDirection(MarkerCount) And 65280) = 512 Then SavedVariable.MarkerOn(MarkerCount) = 0
+            If (SavedVariable.MarkerDirection(MarkerCount) And MARKER_TYPE_MASK) = MARKER_TYPE_STICKY Then SavedVariable.MarkerOn(MarkerCount) = 0
         Next MarkerCount
         DrawWaves()
     End Sub
@@ -407,7 +407,7 @@ ExitSaveBetweenCursors:
                 SavedVariable.MarkerWave(MarkerNumber) = 0
                 SavedVariable.MarkerOn(MarkerNumber) = True
                 SavedVariable.MarkerPosition(MarkerNumber) = 100
-                SavedVariable.MarkerDirection(MarkerNumber) = &H100
+                SavedVariable.MarkerDirection(MarkerNumber) = MARKER_TYPE_MARKER
                 SavedVariable.MarkerText(MarkerNumber) = "Click to Edit Text"
                 Exit For
             End If
@@ -482,13 +482,13 @@ ExitSaveBetweenCursors:
         DACOut = CInt(DACSlider.Value)
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub FreqSlider_ValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.RoutedPropertyChangedEventArgs(Of Double)) Handles FreqSlider.ValueChanged
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
 
     End Sub
     Private Sub ClearButton_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles ClearButton.Click
@@ -498,7 +498,7 @@ ExitSaveBetweenCursors:
         EdgeDetector4 = 0
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 1)
+        SetProtolyzerData(DONT_BOOTLOAD, CLEAR)
 
     End Sub
     Private Sub FreqLabel_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles FreqLabel.MouseDown
@@ -518,14 +518,14 @@ ExitSaveBetweenCursors:
         BuzzerFrequency = 1
         BuzzerDuration = 10
         TriangleNotSine = 0
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
 
     End Sub
     Private Sub TriangleRadioButton_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles TriangleRadioButton.Checked
         TriangleNotSine = 1
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
 
     End Sub
     Private Sub DACLabel_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles DACLabel.MouseDown
@@ -554,49 +554,49 @@ ExitSaveBetweenCursors:
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X10_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X10.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X100_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X100.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X1K_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X1K.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X10K_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X10K.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X100K_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X100K.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X1M_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X1M.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub X10M_Checked(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles X10M.Checked
         SetFreqFromGUI()
         BuzzerFrequency = 1
         BuzzerDuration = 10
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub BaudRate_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles BaudRate.MouseDown
         Dim TempS As String
@@ -606,7 +606,7 @@ ExitSaveBetweenCursors:
             If Val(TempS) < 110 Then TempS = 110
             GlobalBaudRate = Val(TempS)
         End If
-        SetProtolyzerData(0, 0)
+        SetProtolyzerData(DONT_BOOTLOAD, NO_CLEAR)
     End Sub
     Private Sub InitProtolyzer_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles InitProtolyzer.Click
         ProtoReconfigure(1)

@@ -625,7 +625,7 @@ Module Proto
         Splash.Show()
         ' The bootload request must go out before InitBootloader. With BOOTLOAD, SetProtolyzerData
         ' does not read a reply.
-        SetProtolyzerData(BOOTLOAD, 0)
+        SetProtolyzerData(BOOTLOAD, NO_CLEAR)
         InitBootloader()
         DelayMS(275)
         PickConfig(ChosenConfig)

@@ -20,8 +20,8 @@ Partial Module Utils
         ' Each WriteLine writes a quoted key and its value as one comma-separated record. The
         ' entries form a fixed sequence, so the count and order of lines is the file layout.
         WriteLine(1, "SavedVariable.WaveHighlighted", SavedVariable.WaveHighlighted)
-        ' The bound is inclusive, so every per-channel array needs indexes 0 through SND_VALID.
-        For j = 0 To SND_VALID
+        ' The bound is inclusive, so every per-channel array needs indexes 0 through 31.
+        For j = 0 To 31
             ' Write the Bus type
             WriteLine(1, "BusType" & Str(j), SavedVariable.BusType(j))
             ' Write the bus lines
@@ -111,7 +111,7 @@ Partial Module Utils
         For j = 0 To 255
             WriteLine(1, "SavedVariable.TBuffer" & Str(j), SavedVariable.TBuffer(j))
         Next j
-        For j = 0 To SND_VALID
+        For j = 0 To 31
             WriteLine(1, "SavedVariable.TriggerSetting" & Str(j), SavedVariable.TriggerSetting(j))
         Next j
         WriteLine(1, "SavedVariable.TriggerStates", SavedVariable.TriggerStates)
@@ -168,12 +168,12 @@ Partial Module Utils
         ' The wave index is the outer loop, so all channels for wave 0 come first. For j = 2 and
         ' ch = 5 the key is "SignalsInWave 2- 5" and the value is SignalsInWave(5, 2).
         For j = 0 To 17
-            For ch = 0 To SND_VALID
+            For ch = 0 To 31
                 WriteLine(1, "SignalsInWave" & Str(j) & "-" & Str(ch), SavedVariable.SignalsInWave(ch, j))
             Next
         Next
         WriteLine(1, "GlobalCalValue", GlobalCalValue)
-        For j = 0 To SND_VALID
+        For j = 0 To 31
             WriteLine(1, "SignalLabel" & Str(j), SavedVariable.WaveName(j))
         Next
         ' These two positions come from the form's scroll controls, not from SavedVariable.
@@ -192,7 +192,7 @@ Partial Module Utils
             WriteLine(1, "SavedVariable.MarkerDirection" & Str(j), SavedVariable.MarkerDirection(j))
             WriteLine(1, "SavedVariable.MarkerOn" & Str(j), SavedVariable.MarkerOn(j))
         Next
-        For j = 0 To SND_VALID
+        For j = 0 To 31
             WriteLine(1, "SavedVariable.ProtocolOn" & Str(j), SavedVariable.ProtocolOn(j))
             WriteLine(1, "SavedVariable.ProtocolFile" & Str(j), SavedVariable.ProtocolFile(j))
         Next

@@ -15,7 +15,7 @@ Partial Module Utils
         ' Any runtime error, including a failed file open, ends the routine without a message.
         On Error GoTo err_hand
         Dim TFilename As String
-        Dim BusSeen(SND_VALID + 1, 1) As Byte
+        Dim BusSeen(32, 1) As Byte
         Dim ThisLine As String
         Dim WindowCaption As String = ""
 
@@ -56,11 +56,11 @@ Partial Module Utils
             ' Enumerators are structures. They live in this array and are advanced through it, so
             ' each MoveNext changes the stored one. Copying one to a local and advancing that
             ' would leave the stored enumerator where it was.
-            Dim DPtr(SND_VALID, 1) As List(Of Element).Enumerator
-            Dim BusFinished(SND_VALID, 1) As Boolean
+            Dim DPtr(31, 1) As List(Of Element).Enumerator
+            Dim BusFinished(31, 1) As Boolean
             ' Each enumerator is primed with MoveNext so Current holds the first element. An empty
             ' list is marked finished at once, and its Current is never read.
-            For BusNum = 0 To SND_VALID
+            For BusNum = 0 To 31
                 BusFinished(BusNum, 0) = False
                 BusFinished(BusNum, 1) = False
                 DPtr(BusNum, 0) = Decode.DecodeList(BusNum, 0).GetEnumerator
@@ -99,7 +99,7 @@ Partial Module Utils
                 ' Only elements starting below 2,000,000,000 samples can be chosen.
                 MinIndex = 2000000000
                 Found = False
-                For BusNum = 0 To SND_VALID
+                For BusNum = 0 To 31
                     If SavedVariable.WaveInUse(BusNum) = False Then
                         Continue For
                     End If
@@ -174,7 +174,7 @@ err_hand:
     Public Sub SaveAsMenuRoutineBusAllTextFilename(ByVal TFilename As String)
 
         On Error GoTo err_hand
-        Dim BusSeen(SND_VALID + 1, 1) As Byte
+        Dim BusSeen(32, 1) As Byte
         Dim ThisLine As String
         Dim WindowCaption As String = ""
 
@@ -201,9 +201,9 @@ err_hand:
         If SavedVariable.TOCursor >= SavedVariable.ActualNumberOfSamples Then
             SavedVariable.TOCursor = SavedVariable.ActualNumberOfSamples - 1
         End If
-        Dim DPtr(SND_VALID, 1) As List(Of Element).Enumerator
-        Dim BusFinished(SND_VALID, 1) As Boolean
-        For BusNum = 0 To SND_VALID
+        Dim DPtr(31, 1) As List(Of Element).Enumerator
+        Dim BusFinished(31, 1) As Boolean
+        For BusNum = 0 To 31
             BusFinished(BusNum, 0) = False
             BusFinished(BusNum, 1) = False
             DPtr(BusNum, 0) = Decode.DecodeList(BusNum, 0).GetEnumerator
@@ -237,7 +237,7 @@ err_hand:
 
             MinIndex = 2000000000
             Found = False
-            For BusNum = 0 To SND_VALID
+            For BusNum = 0 To 31
                 If SavedVariable.WaveInUse(BusNum) = False Then
                     Continue For
                 End If

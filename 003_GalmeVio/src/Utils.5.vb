@@ -117,7 +117,7 @@ Partial Module Utils
             Input(1, SavedVariable.Parity(i))
             Input(1, tempstr)
             Input(1, SavedVariable.ASCII(i))
-            SavedVariable.ASCII(i) = SND_NOSTOP
+            SavedVariable.ASCII(i) = 16
             Input(1, tempstr)
             Input(1, SavedVariable.PS2DataSignal(i))
             Input(1, tempstr)
@@ -247,7 +247,7 @@ Partial Module Utils
         Input(1, tempstr)
         Input(1, SavedVariable.AnalogLowOn)
 
-        For i = 0 To SND_NOSTOP
+        For i = 0 To 16
             Input(1, tempstr)
             Input(1, tempstr)
             Input(1, tempstr)

@@ -564,7 +564,7 @@ CheckNext: 'now look for nearest edge by scanning right and left by one sample u
         End If
 
         ' A Visibility value of 0 is Visible.
-        Form1.Progress.Visibility = 0
+        Form1.Progress.Visibility = System.Windows.Visibility.Visible
         Form1.Status.Content = "Writing Header"
         Form1.Progress.Value = 0
         DelayMS(50)
@@ -599,7 +599,7 @@ CheckNext: 'now look for nearest edge by scanning right and left by one sample u
         End If
         Form1.Status.Content = "Ready"
         DelayMS(50)
-        Form1.Progress.Visibility = 0
+        Form1.Progress.Visibility = System.Windows.Visibility.Visible
 FrameError:
     End Sub
     Function ObjectCopy(ByVal obj As Object) As Object
@@ -626,7 +626,7 @@ FrameError:
         SaveFilename = Filename
         SetTitle()
 
-        Form1.Progress.Visibility = 0
+        Form1.Progress.Visibility = System.Windows.Visibility.Visible
         Form1.Status.Content = "Writing Header"
         Form1.Progress.Value = 0
         DelayMS(50)
@@ -661,7 +661,7 @@ FrameError:
 
         Form1.Status.Content = "Ready"
         DelayMS(50)
-        Form1.Progress.Visibility = 0
+        Form1.Progress.Visibility = System.Windows.Visibility.Visible
 FrameError:
     End Sub
 
