@@ -175,7 +175,7 @@ Module Decode
 
         Tstream = New FileStream(Filename, FileMode.Open)
 
-        TotalBytes = CLng(Tstream.Length)
+        TotalBytes = Tstream.Length
 
         ' At most the first 50,000,000 bytes are read. Records beyond that are not loaded.
         If Tstream.Length > 50000000 Then
@@ -540,7 +540,7 @@ Module Decode
                                     StartDecodeSample, _
                                     EndDecodeSample, _
                                     SavedVariable.Rate_Renamed, _
-                                    CInt(SavedVariable.Channels(DecodeWave)), _
+                                    SavedVariable.Channels(DecodeWave), _
                                     SavedVariable.ClockSignals(DecodeWave), _
                                     1, _
                                     SavedVariable.ClockEdge(DecodeWave), _
@@ -2354,7 +2354,7 @@ returnpoint:
         TotalItems = DecodeList(tWave, tOffset).Count
 
         ' Find the correct offset.
-        X = CInt(tOffset)
+        X = tOffset
 
         ' If this is the first find in a series of finds, set the next entry to 0. Else use the next entry to search.
         If tFindFirst = True Then

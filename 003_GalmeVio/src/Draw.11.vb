@@ -319,7 +319,7 @@ Partial Module Draw
 
             ' Example: a label measuring 52 px starting at 0 ends at 60, leaving 8 px of padding
             ' around the text.
-            tEnd = CInt(tStart + GetTextWidth(tLabel, TextSize, waveHorizontalGradientB) + 8)
+            tEnd = tStart + GetTextWidth(tLabel, TextSize, waveHorizontalGradientB) + 8
             DrawRoundedRectangle(tStart, tLine * tHeight + smallGapTop, tEnd, tLine * tHeight + tHeight - (2 * smallGap) + smallGapTop)
         Else
             'setup the brushes for this hatch

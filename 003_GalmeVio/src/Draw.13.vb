@@ -555,7 +555,7 @@ Partial Module Draw
         SetBrushes(New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.OCursorColor)), New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.OCursorColor)), CursorWidth)
         DrawLine(CSng(OCursorPosition), 0.0, CSng(OCursorPosition), Position2)
         SetBrushes(New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.TriggerColor)), New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.TriggerColor)), CursorWidth)
-        DrawLine(CSng(TriggerPosition), 0.0, CSng(TriggerPosition), CSng(Position))
+        DrawLine(CSng(TriggerPosition), 0.0, CSng(TriggerPosition), Position)
 
 
         ' The whole overview layer is added at 0.7 opacity.
@@ -581,16 +581,16 @@ Partial Module Draw
         ' the right edge is checked, so a label may start at a negative x.
         Position = PixelGivenSample(SavedVariable.TOCursor) - 8
         If Position < Form1.PaintGrid.ActualWidth Then
-            DrawText("X2", CInt(Position), 0, 12, New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.OCursorColor)), FontWeights.Bold)
+            DrawText("X2", Position, 0, 12, New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.OCursorColor)), FontWeights.Bold)
         End If
         Position = PixelGivenSample(SavedVariable.TXCursor) - 8
         If Position < Form1.PaintGrid.ActualWidth Then
-            DrawText("X1", CInt(Position), 0, 12, New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.XCursorColor)), FontWeights.Bold)
+            DrawText("X1", Position, 0, 12, New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.XCursorColor)), FontWeights.Bold)
         End If
         Position = PixelGivenSample(SavedVariable.TTrigger) - 3
 
         If Position < Form1.PaintGrid.ActualWidth Then
-            DrawText("T", CInt(Position), 0, 12, New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.TriggerColor)), FontWeights.Bold)
+            DrawText("T", Position, 0, 12, New SolidColorBrush(MediaColorFromDrawingColor(SavedConfig.TriggerColor)), FontWeights.Bold)
         End If
 
         ScreenText = New DropShadowEffect

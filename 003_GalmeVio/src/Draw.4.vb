@@ -534,7 +534,7 @@ Partial Module Draw
         End If
 
         'Get the X-Y coordinates of the mouse
-        Dim aPoint As Point = e.GetPosition(DirectCast(WaveLabelControl(SelectedWaveline), IInputElement))
+        Dim aPoint As Point = e.GetPosition(WaveLabelControl(SelectedWaveline))
         Dim X As Double = aPoint.X
         Dim Y As Double = aPoint.Y
 
@@ -591,7 +591,7 @@ Partial Module Draw
         Loop
 
         'Get X or Y component of the location.
-        Point = e.GetPosition(DirectCast(WaveGraphControl(rindex), IInputElement))
+        Point = e.GetPosition(WaveGraphControl(rindex))
 
         Y = Point.Y
         X = Point.X

@@ -134,7 +134,7 @@ Partial Module Draw
                                                                       System.Globalization.CultureInfo.GetCultureInfo("en-us"),
                                                                       System.Windows.FlowDirection.LeftToRight,
                                                                       New System.Windows.Media.Typeface("Segoe UI"),
-                                                                      CInt(size), br)
+                                                                      size, br)
 
     Globaldc.DrawText(myFormattedText1, New System.Windows.Point(x, y))
   End Sub

@@ -425,7 +425,7 @@ Partial Public Class MainWindow
         tempHandleX = iWndHandle.Handle
         WPFwindowsource = HwndSource.FromHwnd(tempHandleX)
         WPFwindowsource.CompositionTarget.BackgroundColor = Colors.Transparent
-        Dim h1 As System.IntPtr = CType(WPFwindowsource.Handle(), System.IntPtr)
+        Dim h1 As System.IntPtr = WPFwindowsource.Handle
 
         ' Retrieve the WPF Wrapper window handle value.
         Dim nHwnd As Integer
@@ -457,7 +457,7 @@ Partial Public Class MainWindow
         CropCanvas.Width = Form1.Width
         CropCanvas.Height = Form1.ActualHeight
         CropCanvas.Margin = New Thickness(0)
-        CropCanvas.Background = CType(Brushes.Transparent, Brush)
+        CropCanvas.Background = Brushes.Transparent
         CropCanvas.Opacity = 1
         AddHandler CropCanvas.MouseDown, AddressOf Utils.crobPictureBox_MouseDown
         AddHandler CropCanvas.MouseMove, AddressOf Utils.crobPictureBox_MouseMove
@@ -495,7 +495,7 @@ Partial Public Class MainWindow
         tempHandleX = iWndHandle.Handle
         WPFwindowsource = HwndSource.FromHwnd(tempHandleX)
         WPFwindowsource.CompositionTarget.BackgroundColor = Colors.Transparent
-        Dim h1 As System.IntPtr = CType(WPFwindowsource.Handle(), System.IntPtr)
+        Dim h1 As System.IntPtr = WPFwindowsource.Handle
 
         ' Retrieve the WPF Wrapper window handle value.
         Dim nHwnd As Integer
@@ -522,7 +522,7 @@ Partial Public Class MainWindow
         tempHandleX = iWndHandle.Handle
         WPFwindowsource = HwndSource.FromHwnd(tempHandleX)
         WPFwindowsource.CompositionTarget.BackgroundColor = Colors.Transparent
-        Dim h1 As System.IntPtr = CType(WPFwindowsource.Handle(), System.IntPtr)
+        Dim h1 As System.IntPtr = WPFwindowsource.Handle
 
         ' Retrieve the WPF Wrapper window handle value.
         Dim nHwnd As Integer
@@ -548,7 +548,7 @@ Partial Public Class MainWindow
         tempHandleX = iWndHandle.Handle
         WPFwindowsource = HwndSource.FromHwnd(tempHandleX)
         WPFwindowsource.CompositionTarget.BackgroundColor = Colors.Transparent
-        Dim h1 As System.IntPtr = CType(WPFwindowsource.Handle(), System.IntPtr)
+        Dim h1 As System.IntPtr = WPFwindowsource.Handle
 
         ' Retrieve the WPF Wrapper window handle value.
         Dim nHwnd As Integer

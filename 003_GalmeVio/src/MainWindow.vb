@@ -467,7 +467,7 @@ Partial Public Class MainWindow
         If SavedVariable.FenvaVikType = 9 Then
             ' Only type 9 takes its sample count from here, in units of 1024 x 1024. For example,
             ' a slider size of 4 gives 4,194,304 samples.
-            SavedVariable.NumberOfSamplesToCapture = SizeAtSliderTick(SizeScroll.Value) * CInt(&H400) * CInt(&H400)
+            SavedVariable.NumberOfSamplesToCapture = SizeAtSliderTick(SizeScroll.Value) * &H400 * &H400
         End If
 
         If SavedVariable.CompressionOn Then

@@ -422,7 +422,7 @@
         ' The analog generator's slider holds the frequency's logarithm; 1000 Hz sets it to 3.
         AGenFrequency = 1000
         DGenFilename = ""
-        NumberOfSamplesToCapture = SizeAtSliderTick(SizeScrollValue) * CInt(&H400) * CInt(&H400)
+        NumberOfSamplesToCapture = SizeAtSliderTick(SizeScrollValue) * &H400 * &H400
 
         For i = 0 To 9
             HWaveStart(i) = -1

@@ -346,7 +346,7 @@ Partial Module Utils
 
         ' The low byte of Cval goes into the red slot of FromArgb. CalcUniqueColorDrawing keeps
         ' the same order so both give the same colour for a name.
-        CalcUniqueColor = New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(255, CInt(b), CInt(g), CInt(r)))
+        CalcUniqueColor = New System.Windows.Media.SolidColorBrush(System.Windows.Media.Color.FromArgb(255, b, g, r))
 
 
     End Function
@@ -385,7 +385,7 @@ Partial Module Utils
         If g < Min Then g = Min
         If b < Min Then b = Min
 
-        CalcUniqueColorDrawing = System.Drawing.Color.FromArgb(255, CInt(b), CInt(g), CInt(r))
+        CalcUniqueColorDrawing = System.Drawing.Color.FromArgb(255, b, g, r)
 
 
     End Function
