@@ -80,17 +80,13 @@ Partial Public Class MDIWPFWindow
             ' Documents named PPWindow1 to PPWindow4 map to listing indexes 0 to 3. For any other
             ' active document the file is still created but left empty.
             If CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow1" Then
-                Dim temp1 As String = ConvertPacketsToText(0)
-                PrintLine(1, temp1)
+                PrintLine(1, ConvertPacketsToText(0))
             ElseIf CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow2" Then
-                Dim temp1 As String = ConvertPacketsToText(1)
-                PrintLine(1, temp1)
+                PrintLine(1, ConvertPacketsToText(1))
             ElseIf CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow3" Then
-                Dim temp1 As String = ConvertPacketsToText(2)
-                PrintLine(1, temp1)
+                PrintLine(1, ConvertPacketsToText(2))
             ElseIf CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow4" Then
-                Dim temp1 As String = ConvertPacketsToText(3)
-                PrintLine(1, temp1)
+                PrintLine(1, ConvertPacketsToText(3))
             End If
             FileClose(1)
             NoWaitCursor()
@@ -111,17 +107,13 @@ NoSTextSave:
             Dim SaveFileString As String = RTFSaveDialog.FileName
             FileOpen(2, SaveFileString, OpenMode.Output)
             If CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow1" Then
-                Dim temp1 As String = ConvertPacketsToRTF(0)
-                PrintLine(2, temp1)
+                PrintLine(2, ConvertPacketsToRTF(0))
             ElseIf CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow2" Then
-                Dim temp1 As String = ConvertPacketsToRTF(1)
-                PrintLine(2, temp1)
+                PrintLine(2, ConvertPacketsToRTF(1))
             ElseIf CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow3" Then
-                Dim temp1 As String = ConvertPacketsToRTF(2)
-                PrintLine(2, temp1)
+                PrintLine(2, ConvertPacketsToRTF(2))
             ElseIf CType(dockSite.ActiveWindow, FrameworkElement).Name = "PPWindow4" Then
-                Dim temp1 As String = ConvertPacketsToRTF(3)
-                PrintLine(2, temp1)
+                PrintLine(2, ConvertPacketsToRTF(3))
             End If
             FileClose(2)
             NoWaitCursor()

@@ -146,7 +146,6 @@ Module SerialPort
 
         Dim ProtoSerialStrings() As String
         Dim ProtoFriendlyStrings() As String
-        Dim PortNum As Integer
 
         ' get list of serial port enumeration values
         ProtoSerialStrings = GetPortValueStrings()
@@ -155,9 +154,7 @@ Module SerialPort
         ProtoFriendlyStrings = GetFriendlyNameStrings()
 
         ' find the COM port containing the Protolyzer
-        PortNum = GetComPortWithProtolyzer(ProtoSerialStrings, ProtoFriendlyStrings)
-
-        Return PortNum
+        Return GetComPortWithProtolyzer(ProtoSerialStrings, ProtoFriendlyStrings)
 
     End Function
 

@@ -64,9 +64,7 @@ Partial Public Class SplashScreen
         Else
             mystr = "Loading Last File"
             Log(mystr)
-            Dim DefaultFilePath As String
-            DefaultFilePath = DefaultDataPath & "last.usbeerx"
-            ReadData(DefaultFilePath)
+            ReadData(DefaultDataPath & "last.usbeerx")
         End If
         mystr = "Showing tForm"
         Log(mystr)

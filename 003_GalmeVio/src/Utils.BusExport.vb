@@ -19,7 +19,6 @@ Partial Module Utils
         Dim ThisLine As String
         Dim WindowCaption As String = ""
 
-        Dim result As Integer
         Dim Path As Integer
         Dim BusNum As Integer
         Dim SignalNum As Integer
@@ -74,7 +73,7 @@ Partial Module Utils
             Next
 
             ' File number 1 is fixed, so it must not already be open elsewhere. Output mode
-            ' creates or overwrites the file. FileClose below closes number 1 through result.
+            ' creates or overwrites the file. FileClose below closes number 1.
             FileOpen(1, TFilename, OpenMode.Output)
 
 
@@ -155,8 +154,7 @@ Partial Module Utils
                     Continue Do
                 End If
             Loop
-            result = 1
-            FileClose(result)
+            FileClose(1)
 
             System.Windows.Forms.Cursor.Current = SavedCursor
         End If
@@ -178,7 +176,6 @@ err_hand:
         Dim ThisLine As String
         Dim WindowCaption As String = ""
 
-        Dim result As Integer
         Dim BusNum As Integer
         Dim SignalNum As Integer
         Dim BusAsc As Byte = 0
@@ -280,8 +277,7 @@ err_hand:
             End If
 
         Loop
-        result = 1
-        FileClose(result)
+        FileClose(1)
 
         System.Windows.Forms.Cursor.Current = SavedCursor
 

@@ -276,10 +276,7 @@ Partial Module Utils
 
         ' The file must be closed before it is read back so that all printed output is in it.
         FileClose(1)
-        Dim results As String
-
-        results = My.Computer.FileSystem.ReadAllText(DefaultDataPath & "rtf.txt")
-        Return (results)
+        Return My.Computer.FileSystem.ReadAllText(DefaultDataPath & "rtf.txt")
 
     End Function
 

@@ -171,7 +171,6 @@ Partial Module Utils
 
     End Function
     Function ConvertPacketsToRTF(ByRef Index As Byte) As String
-        Dim fout As String
         Dim Layer As Integer
         Dim TitleS, InfoS As String
         Dim PastLen, TitleLen, InfoLen, SpaceBefore, SpaceAfter, cp, bgcolor, Pin As Integer
@@ -274,8 +273,7 @@ Partial Module Utils
         FileClose(1)
 
         RTB.LoadFile(DefaultDataPath + "rtf.txt", Windows.Forms.RichTextBoxStreamType.PlainText)
-        fout = RTB.Text
-        Return fout
+        Return RTB.Text
 
     End Function
 
