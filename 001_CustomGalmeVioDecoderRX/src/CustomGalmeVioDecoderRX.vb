@@ -44,9 +44,10 @@ Public Class CustomGalmeVioDecoderRX            'This class houses the main code
     Public Sub DecodeCustom(ByVal OutFilename As String, ByVal NumberOfSamples As Long, ByVal SamplingRate As Integer, ByVal Parameters As String)
         'The actual code for the custom decoder is in this sub
         'Inputs are the output filename (actually a temporary file,) number of samples captured, the sampling rate, and any defined parameters.
+        Dim CustomOutStream As FileStream = Nothing
         Try
             'Open the file for the output decode file
-            Dim CustomOutStream As New FileStream(OutFilename, FileMode.Append, FileAccess.Write)
+            CustomOutStream = New FileStream(OutFilename, FileMode.Append, FileAccess.Write)
             Dim CustomWriter As New BinaryWriter(CustomOutStream)
 
             Dim Sample As Long                      'Loop processing sample number
@@ -314,6 +315,8 @@ Public Class CustomGalmeVioDecoderRX            'This class houses the main code
             'this exception block should have not errors under normal conditions
             'should only be entered if exception condition occurred or if the
             'output file could not be opened (e.g., file access conflict)
+        Finally
+            If CustomOutStream IsNot Nothing Then CustomOutStream.Close()
         End Try
     End Sub
 
