@@ -660,7 +660,7 @@ Public Module Acquire
     End Sub
 
     Public Sub PSoCSquareWave(ByVal TicksPerCycle As Integer, ByVal ClockDiv As Long, ByVal MinVolts As Single, ByVal MaxVolts As Single)
-        Dim X As Double
+        Dim X As Integer
         Dim MinVal As Double
         Dim MaxVal As Double
         ' Volts to DAC counts at 172 counts per 2.8 V. Example: 1.4 V gives 86.
@@ -1023,6 +1023,7 @@ Public Module Acquire
                     WriteRXReg(9, (BLen >> 16) And 255)
                     WriteRXReg(10, (BLen >> 8) And 255)
                     WriteRXReg(11, (BLen >> 0) And 255)
+                    BLen = 0
 
                     ' Registers 4-7 receive a bit for every signal used by an enabled wave. A
                     ' scope wave (bus type 100) sets the whole of bits 16-23 for channel 1 and
