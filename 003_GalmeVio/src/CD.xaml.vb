@@ -2632,11 +2632,12 @@ Partial Public Class ChannelSettings
         'here we need to check if there is a trigger enabled on any same channel #, if so, change to same trigger, otherwise reset to no trigger
         For h As Integer = 0 To 31
             ' Only channels with BusType 0 (plain signals) are looked at. When one shows the same
-            ' WaveSignals value as this channel, this channel takes its TriggerSetting. If several
+            ' WaveSignals value as this channel, this channel takes its TriggerSetting, unless this
+            ' channel is analog (BusType 100), whose WaveSignals is a channel selector. If several
             ' channels match, the last one in index order wins. If ChangingChannel is itself
             ' BusType 0 it also matches itself, which leaves its value unchanged. If nothing
             ' matches, the -1 set at the top stays.
-            If SavedVariable.BusType(h) = 0 Then 'is there a trigger set on this
+            If SavedVariable.BusType(h) = 0 AndAlso SavedVariable.BusType(ChangingChannel) <> 100 Then 'is there a trigger set on this
                 If SavedVariable.WaveSignals(h) = SavedVariable.WaveSignals(ChangingChannel) Then
                     ' The existing comment on the If above covers the check; this line copies the
                     ' trigger value.
