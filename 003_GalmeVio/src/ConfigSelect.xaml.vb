@@ -70,11 +70,11 @@ Public Class ConfigSelect
 
         If IO.File.Exists(TextFile) = True Then
             Dim tr As TextRange = New TextRange(TextDescription.Document.ContentStart, TextDescription.Document.ContentEnd)
-            Dim fs As IO.FileStream = New IO.FileStream(TextFile, IO.FileMode.Open)
-            ' The range spans the whole document, so the loaded file replaces the previous
-            ' description.
-            tr.Load(fs, DataFormats.Rtf)
-            fs.Close()
+            Using fs As IO.FileStream = New IO.FileStream(TextFile, IO.FileMode.Open, IO.FileAccess.Read)
+                ' The range spans the whole document, so the loaded file replaces the previous
+                ' description.
+                tr.Load(fs, DataFormats.Rtf)
+            End Using
         End If
 
         LargeImage.Source = Proto.GetDebugCenterBitmapImage(senderListBox.SelectedItem.Tag)
@@ -89,7 +89,7 @@ Public Class ConfigSelect
     Private Sub OK_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles OK.Click
         Me.Close()
         ' Confirming the configuration that is already current does not reconfigure the device.
-        If SelectedConfig <> Globals.GlobalConfiguration Then
+        If SelectedConfig <> 0 AndAlso SelectedConfig <> Globals.GlobalConfiguration Then
             Proto.ProtoReconfigure(SelectedConfig)
             ' This is recorded only after ProtoReconfigure returns, so an exception there leaves
             ' the current configuration unchanged.
