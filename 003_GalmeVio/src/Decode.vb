@@ -174,6 +174,7 @@ Module Decode
         Dim tString As String
 
         Tstream = New FileStream(Filename, FileMode.Open)
+        Try
 
         TotalBytes = Tstream.Length
 
@@ -220,7 +221,9 @@ Module Decode
             End If
         End While
 
-        Tstream.Close()
+        Finally
+            Tstream.Close()
+        End Try
 
         ReadDecodeFileIntoList = 1
 
@@ -646,7 +649,7 @@ Module Decode
                                       GetSampleRate(SavedVariable.Rate_Renamed), _
                                       SavedVariable.CustomParameters(DecodeWave))
         Catch ex As Exception
-
+            System.Windows.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -764,7 +767,7 @@ Module Decode
 
             DelayMS(10)  ' update screen every 10 milliseconds
         End While
-        Globals.Form1.Progress.Visibility = Windows.Visibility.Visible
+        Globals.Form1.Progress.Visibility = Windows.Visibility.Hidden
         Globals.Form1.Status.Content = "Ready"
     End Sub
 
@@ -2222,6 +2225,9 @@ returnpoint:
         Next
 
         ' Either set the start sample or find the last state we're searching for
+        If Range.StartSample < 0 Then
+            Return Range
+        End If
         Dim LastMatchStart As Long = Range.StartSample - 1
         lastsample = SampleData(LastMatchStart) And tMaskFrom
         Dim lastState As Integer
@@ -2505,6 +2511,9 @@ returnpoint:
         Next
 
         ' Either set the start sample or find the last state we're searching for
+        If Range.StartSample < 0 Then
+            Return Range
+        End If
         Dim LastMatchStart As Long = Range.StartSample - 1
         ' Check to see if our new value matches what we want
         lastsample = FilteredSample(((SampleData(LastMatchStart) >> Bytemask) And 255))
