@@ -342,13 +342,15 @@ Partial Module Draw
 
     ''' <summary>
     ''' Marks an element too narrow for a box with one vertical line covering the same height as a
-    ''' box on that line, always drawn with white brushes.
+    ''' box on that line, drawn in the supplied colour.
     ''' </summary>
     Public Sub DrawElementLine(ByVal tStart As Integer, ByVal tLine As Integer, ByVal tColor As System.Drawing.Color, ByVal tHeight As Integer)
         Dim smallGap = tHeight * WAVELINE_INSIDE_WAVE_HORIZONTAL_MARGIN_PERCENTAGE / 2
         Dim smallGapTop = smallGap
 
-        SetBrushes(Brushes.White, Brushes.White, 1)
+        Dim lineBrush As New SolidColorBrush(MediaColorFromDrawingColor(tColor))
+        lineBrush.Freeze()
+        SetBrushes(lineBrush, lineBrush, 1)
         DrawLine(tStart, tLine * tHeight + smallGapTop, tStart, tLine * tHeight + tHeight - (2 * smallGap) + smallGapTop)
     End Sub
 
