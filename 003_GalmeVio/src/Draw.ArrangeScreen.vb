@@ -113,8 +113,6 @@ Partial Module Draw
             Form1.OverallPanel.RowDefinitions(0).Height = New GridLength(0, GridUnitType.Auto)
         End If
 
-        Form1.OverallPanel.RowDefinitions(0).Height = New GridLength(0, GridUnitType.Auto)
-
 
         ' Only rows 1 and 5 (25 px each) depend on ShowAnnotation. Row 2 takes all remaining
         ' height as star, row 3 is a fixed 4 px strip, and row 4 comes from SavedConfig.PPHeight.
