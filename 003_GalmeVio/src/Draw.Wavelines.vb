@@ -655,7 +655,7 @@ Partial Module Draw
         Dim textbox As TextBox
         For i1 = 0 To 31
             If sender Is WaveNameControl(i1) Then
-                SavedVariable.WaveName(SavedVariable.WaveSignals(i1)) = WaveNameControl(i1).Text
+                SavedVariable.WaveName(i1) = WaveNameControl(i1).Text
             End If
         Next
         textbox = CType(e.Source, TextBox)
