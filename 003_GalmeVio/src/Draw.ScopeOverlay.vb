@@ -201,7 +201,7 @@ Partial Module Draw
                     Dim highpixel As Double
                     highpixel = PixelGivenVolts(Globals.GlobalTriggerLevel, TriggerChannel, CShort(WaveGraphControl(cc).ActualHeight), Globals.SavedVariable.NumberOfDiv)
 
-                    If highpixel > 0 And highpixel < Form1.PaintGrid.ActualWidth Then
+                    If highpixel > 0 And highpixel < WaveGraphControl(cc).ActualHeight Then
                       SetBrushesDashed(New SolidColorBrush(Utils.MediaColorFromDrawingColor(SavedConfig.TriggerColor)), New SolidColorBrush(Utils.MediaColorFromDrawingColor(SavedConfig.TriggerColor)), 1)
                         DrawLineWave(cc, 0, highpixel, WaveGraphControl(cc).ActualWidth, highpixel)
                     End If
