@@ -313,7 +313,7 @@ Partial Module Draw
             Marker(i).Margin = New Thickness(WAVELINE_LEFT_MARGIN, 10000, 0, 0)
             ' Markers start hidden and have to be shown and placed before use.
             Marker(i).Visibility = Visibility.Collapsed
-            AddHandler Marker(i).MouseDown, AddressOf MarkerClick
+            AddHandler Marker(i).PreviewMouseDown, AddressOf MarkerClick
             Marker(i).ToolTip = "Click to edit this marker"
         Next
 
