@@ -64,7 +64,7 @@ Partial Public Class MDIWPFWindow
     End Sub
 
     Private Sub MenuSaveAsText_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuSaveAsText.Click
-        ' Any error jumps to the end label, so a failed save ends quietly with no message.
+        ' Any error jumps to the end label, which closes the file and reports the failure.
         On Error GoTo NoSTextSave
         Dim TextSaveDialog = New System.Windows.Forms.SaveFileDialog()
         TextSaveDialog.CheckPathExists = True
@@ -91,8 +91,12 @@ Partial Public Class MDIWPFWindow
             FileClose(1)
             NoWaitCursor()
         End If
+        Exit Sub
 
 NoSTextSave:
+        FileClose(1)
+        NoWaitCursor()
+        MessageBox.Show("The file could not be saved: " & Err.Description)
     End Sub
 
     Private Sub MenuSaveAsRTF_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuSaveAsRTF.Click
@@ -118,8 +122,12 @@ NoSTextSave:
             FileClose(2)
             NoWaitCursor()
         End If
+        Exit Sub
 
 NoPPSave:
+        FileClose(2)
+        NoWaitCursor()
+        MessageBox.Show("The file could not be saved: " & Err.Description)
     End Sub
 
     Private Sub MenuPrint_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuPrint.Click
@@ -138,6 +146,7 @@ NoPPPrint:
     End Sub
 
     Private Sub MenuCopy_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuCopy.Click
+        If dockSite.ActiveWindow Is Nothing Then Return
         ' The clipboard is cleared first, so only the plain text of the active listing is left on
         ' it.
         My.Computer.Clipboard.Clear()
@@ -209,6 +218,7 @@ NoPPPrint:
         ' listings stay the same size. CInt rounds half to even, so 10 becomes 12 (12.5), and
         ' Smaller then turns 12 into 10 (9.6). At size 2, neither menu changes anything: 2.5 and
         ' 1.6 both round to 2.
+        If dockSite.ActiveWindow Is Nothing Then Return
         Dim newFontSize As Integer = CType(dockSite.ActiveWindow, Control).FontSize
         newFontSize = CInt(newFontSize * 1.25)
         For Each PPWindow As DockingWindow In dockSite.Documents
@@ -219,6 +229,7 @@ NoPPPrint:
     Private Sub MenuSmaller_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuSmaller.Click
         ' Same rounding as Larger but dividing by 1.25. From 1 the result is 0.8, which rounds to
         ' 1, so the size never reaches 0.
+        If dockSite.ActiveWindow Is Nothing Then Return
         Dim newFontSize As Integer = CType(dockSite.ActiveWindow, Control).FontSize
         newFontSize = CInt(newFontSize / 1.25)
         For Each PPWindow As DockingWindow In dockSite.Documents
