@@ -48,6 +48,7 @@ Partial Public Class MainWindow
         ' This finds the first packet whose second comma field lies beyond the clicked sample. The
         ' decrement after the loop then selects the packet just before it, which is the one at or
         ' before the cursor. XT1 is reused here as the packet index.
+        Decode.HighlightedPacket = Decode.TotalNumberOfPackets
         For XT1 = 0 To Decode.TotalNumberOfPackets - 1
             ptargs = Decode.PacketStrings(XT1).Split(",")
             If Val(ptargs(1)) > tempXscale Then
@@ -310,6 +311,7 @@ Partial Public Class MainWindow
         End While
 
         TempString = CStr(MyWebBrowser.Document.DomDocument.body.innerHTML)
+        MyWebBrowser.Dispose()
 
         StringToMatch = "FenvaVik RX Suite" & "&nbsp;" & "version "
         ' InStr is 1-based and returns 0 when there is no match, so a non-zero result means the
@@ -319,10 +321,11 @@ Partial Public Class MainWindow
             ' The six characters after the marker are taken as the published version.
             VersionTag2 = Mid(TempString, StartPosition1 + Len(StringToMatch), 6)
             ' The installed version is built as Major.Minor.Revision, leaving out Build. It counts
-            ' as current when it appears inside the six-character published tag.
+            ' as current when the six-character published tag starts with it and no further digit
+            ' follows.
             VersionTag1 = (System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Major & "." & System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Minor & "." & System.Reflection.Assembly.GetExecutingAssembly.GetName.Version.Revision)
             StartPosition1 = InStr(VersionTag2, VersionTag1)
-            If StartPosition1 Then
+            If StartPosition1 = 1 AndAlso (Len(VersionTag2) = Len(VersionTag1) OrElse Not Char.IsDigit(VersionTag2.Chars(Len(VersionTag1)))) Then
                 str1 = "GalmeVio user interface design is Copyright " & Year(Today) & ", TORSALOR, Inc." & vbCrLf & _
                 "FenvaVik and PacketPresenter are registered trademarks of TORSALOR, Inc." & vbCrLf & vbCrLf & _
                 "Key components of this hardware/software system hold US Patent 7,911,970 with other patents pending." & _
@@ -469,7 +472,7 @@ Partial Public Class MainWindow
 
         StartDrawing()
         SetBrushes(Brushes.Black, Brushes.Black, 1)
-        DrawRectangle(0, 0, CropCanvas.Width, CropCanvas.ActualHeight)
+        DrawRectangle(0, 0, CropCanvas.Width, CropCanvas.Height)
         FinishDrawing(CropCanvas.Children, 0.5, Nothing)
         CropCanvas.Visibility = Visibility.Visible
 
