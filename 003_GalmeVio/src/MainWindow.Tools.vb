@@ -184,7 +184,7 @@ Partial Public Class MainWindow
 
     Private Sub MenuSaveAsText_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuSaveAsText.Click
 
-        ' Any error jumps to L0 and ends the handler without a message.
+        ' Any error jumps to L0, which closes the file and reports the failure.
         On Error GoTo L0
         Dim myDialog As System.Windows.Forms.SaveFileDialog
         Dim strMsg As String
@@ -226,12 +226,15 @@ Partial Public Class MainWindow
 
         Exit Sub
 L0:
+        FileClose(1)
+        NoWaitCursor()
+        MsgBox("Error Saving File")
     End Sub
 
 
     Private Sub MenuSaveAsRTF_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuSaveAsRTF.Click
 
-        ' Any error jumps to L0 and ends the handler without a message.
+        ' Any error jumps to L0, which closes the file and reports the failure.
         On Error GoTo L0
         Dim myDialog As System.Windows.Forms.SaveFileDialog
         Dim strMsg As String
@@ -271,6 +274,9 @@ L0:
 
         Exit Sub
 L0:
+        FileClose(2)
+        NoWaitCursor()
+        MsgBox("Error Saving File")
     End Sub
 
     Private Sub MenuPrint_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuPrint.Click
@@ -291,6 +297,7 @@ L0:
         Exit Sub
 
 L0:
+        MsgBox("Error Printing")
 
     End Sub
 
