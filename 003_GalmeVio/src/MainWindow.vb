@@ -420,7 +420,7 @@ Partial Public Class MainWindow
             Form1.Status.Content = "Loading Demo File"
             ' The demo capture is read from RXDemo.usbeerx in the program's startup folder.
             ReadData(System.Windows.Forms.Application.StartupPath + "\RXDemo.usbeerx")
-            Form1.Progress.Visibility = Visibility.Visible
+            Form1.Progress.Visibility = Visibility.Hidden
             Form1.Status.Content = "Ready"
             ClearNext = True 'On repeated data cases, make sure that the screen is cleared before processing.
             DrawWaves()
