@@ -84,9 +84,10 @@ Partial Public Class PPControl
 buildpackets:
         If DrawInProgress = True Then
             m = 10
-            GoTo buildpackets
+            Exit Sub
         End If
         DrawInProgress = True
+        Try
 
 
         CRCInit()
@@ -245,7 +246,9 @@ buildpackets:
         Next
 
         Index = GetTickCount
-        DrawInProgress = False
+        Finally
+            DrawInProgress = False
+        End Try
 
     End Sub
     Private Sub ProtocolDecoderWPFWindow_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.GotFocus
