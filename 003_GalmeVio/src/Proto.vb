@@ -680,7 +680,7 @@ Module Proto
         ElseIf tFreq < 1000000.0 Then
             multiplier = 100000.0
             Form1.X1M.IsChecked = True
-        ElseIf tFreq < 10000000.0 Then
+        Else
             multiplier = 1000000.0
             Form1.X10M.IsChecked = True
         End If
