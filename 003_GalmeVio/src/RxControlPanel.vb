@@ -271,7 +271,7 @@ Module RxControlPanel
                 ' 0 is never sent, and the count sent is DGenCustomLength - 1.
                 For n = 0 To (SavedVariable.DGenCustomLength - 2)
                     WriteRXReg(95, SavedVariable.DGenCustomData(n + 1) And &HFF)
-                    Form1.Progress.Value = n / (SavedVariable.DGenCustomLength - 2) * 100
+                    Form1.Progress.Value = n / Math.Max(1, SavedVariable.DGenCustomLength - 2) * 100
                     ' Yield to the UI every 1000 bytes so the progress bar repaints during long
                     ' uploads.
                     If (((n Mod 1000) = 0)) Then DoEvent()
