@@ -205,6 +205,7 @@ Partial Module Utils
         ' This return keeps a successful save from falling through into the error handler.
         Return True
 error_h:
+        FileClose(1)
 
         ' The same message appears wherever the failure occurred, including after part of the file
         ' was already written.
