@@ -107,7 +107,7 @@ Partial Module Utils
     ''' </summary>
     Public Sub SaveAsMenuRoutineScreenText()
 
-        ' Any runtime error jumps to err, which returns without a message.
+        ' Any runtime error jumps to err, which restores the cursor and shows a message.
         On Error GoTo err
         Dim dlg As New SaveFileDialog
         Dim fileName As String
@@ -163,6 +163,8 @@ Partial Module Utils
 
         Exit Sub
 err:
+        If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
+        System.Windows.MessageBox.Show("The file could not be saved. " & Err.Description, "Save")
     End Sub
     ''' <summary>
     ''' Exports every captured sample, index 0 to ActualNumberOfSamples - 1, using the same rate,
@@ -396,6 +398,8 @@ err:
 
         Exit Sub
 err:
+        FileClose(1)
+        If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
     End Sub
 #End Region
 
@@ -464,6 +468,7 @@ err:
         End If
         Exit Sub
 err:
+        FileClose(1)
         ' Raises the guard before the modal prompt and lowers it after.
         _logFileInUse = True
         ' Answering Yes leaves Logging set, so the next call tries the file again. Any other
