@@ -12,7 +12,7 @@ Partial Module Utils
     ''' </summary>
     Public Sub SaveAsMenuRoutineBusAllText()
 
-        ' Any runtime error, including a failed file open, ends the routine without a message.
+        ' Any runtime error, including a failed file open, closes the file and reports the file name.
         On Error GoTo err_hand
         Dim TFilename As String
         Dim BusSeen(32, 1) As Byte
@@ -161,6 +161,9 @@ Partial Module Utils
 
         Exit Sub
 err_hand:
+        FileClose(1)
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        MsgBox("Could Not Write " + TFilename)
         Exit Sub
 
     End Sub
@@ -283,6 +286,9 @@ err_hand:
 
         Exit Sub
 err_hand:
+        FileClose(1)
+        System.Windows.Forms.Cursor.Current = SavedCursor
+        MsgBox("Could Not Write " + TFilename)
         Exit Sub
 
     End Sub
