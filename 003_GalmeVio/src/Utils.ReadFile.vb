@@ -438,7 +438,7 @@ Partial Module Utils
         Form1.Progress.Value = 100
         Form1.Status.Content = "Ready"
         DelayMS(50)
-        Form1.Progress.Visibility = System.Windows.Visibility.Visible
+        Form1.Progress.Visibility = System.Windows.Visibility.Hidden
 
         ReadFile = True
         ClearNext = True
