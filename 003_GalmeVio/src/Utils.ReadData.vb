@@ -54,8 +54,11 @@ Partial Module Utils
 
 		formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full
 
-		OldSavedVariable = DirectCast(formatter.Deserialize(stream), SavedVariableType)
-		stream.Close()
+		Try
+			OldSavedVariable = DirectCast(formatter.Deserialize(stream), SavedVariableType)
+		Finally
+			stream.Close()
+		End Try
 
 
 		If OldSavedVariable.Invert Is Nothing Then
@@ -388,7 +391,7 @@ Partial Module Utils
 		Form1.Status.Content = "Ready"
 
 		DelayMS(50)
-		Form1.Progress.Visibility = Visibility.Visible
+		Form1.Progress.Visibility = Visibility.Hidden
 
 
 		SavedVariable.ProFeaturesEnabled = ThouShaltNotStealOrAreDamnedToHellSweetDreams()
