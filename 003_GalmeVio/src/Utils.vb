@@ -85,6 +85,7 @@ Partial Module Utils
         StartTime = Microsoft.VisualBasic.Timer
         Do
             DoEvent()
+            If Microsoft.VisualBasic.Timer < StartTime Then StartTime = StartTime - 86400
         Loop Until Secs + StartTime <= Microsoft.VisualBasic.Timer
     End Sub
 
@@ -685,6 +686,8 @@ Nofile:
         Exit Sub
 
 CancelledEarly:
+        NoWaitCursor()
+        MsgBox("Unable to save file: " & Err.Description, MsgBoxStyle.Exclamation)
     End Sub
     
     Sub SaveMenuRoutine()
