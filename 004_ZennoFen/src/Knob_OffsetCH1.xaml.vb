@@ -159,8 +159,13 @@ Partial Public Class Knob_OffsetCH1
         ' Moves the reference by the same amount, so the next move is measured from the current
         ' pointer position.
         OriginalAngle = FixAngle(OriginalAngle + NewAngle)
-        ' The delta is negated and rounded to an integer, so moves under half a degree report 0.
-        If NewAngle <> 0.0 Then RaiseEvent ValueChanged(CInt(-NewAngle))
+        ' The delta is negated and rounded to an integer; the unreported fraction carries over
+        ' to later moves.
+        Static PendingDelta As Double = 0.0
+        PendingDelta += -NewAngle
+        Dim Steps As Integer = CInt(PendingDelta)
+        PendingDelta -= Steps
+        If Steps <> 0 Then RaiseEvent ValueChanged(Steps)
         SetAngle(Angle)
     End Sub
 
