@@ -136,6 +136,7 @@ Public Class Knob_OffsetCH2
 
     Public OriginalAngle As Double = 0
     Public PMouseDown As Boolean = False
+    Private DragRemainder As Double = 0
     Private Sub PART_Background_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles PART_Background.MouseDown
         Dim tAngle As Double
         tAngle = CalculatePointerInDegrees(e.GetPosition(sender))
@@ -179,8 +180,11 @@ Public Class Knob_OffsetCH2
         ' Moves the reference along with the drag, so the next move reports only new rotation.
         OriginalAngle += tDeg
         OriginalAngle = FixAngle(OriginalAngle)
-        ' Clockwise is reported as negative, and CInt rounds half to even, so 0.4 reports 0.
-        If tDeg <> 0 Then RaiseEvent ValueChanged(CInt(-tDeg))
+        ' Clockwise is reported as negative, and the fraction CInt leaves is carried to the next move.
+        DragRemainder += tDeg
+        Dim tStep As Integer = CInt(DragRemainder)
+        If tStep <> 0 Then RaiseEvent ValueChanged(-tStep)
+        DragRemainder -= tStep
         SetAngle(nangle)
     End Sub
 
