@@ -264,6 +264,8 @@ Partial Public Class Knob_OffsetSpectrum
 
         ' The drag change is added to the target Angle rather than the pointer angle, so grabbing
         ' the knob does not make it jump to the pointer.
+        ' Only whole degrees are applied; the remainder stays between OriginalAngle and the pointer.
+        deltaAngle = CInt(deltaAngle)
         deg = FixAngle(Angle + deltaAngle)
         ' Moves the reference forward so the next move measures only new movement.
         OriginalAngle = FixAngle(OriginalAngle + deltaAngle)
@@ -271,8 +273,7 @@ Partial Public Class Knob_OffsetSpectrum
         If Not deltaAngle = 0 Then
 
             ' The event reports the change with its sign flipped, so clockwise turns arrive as
-            ' negative. CInt rounds to the nearest whole degree, so a drag step under half a
-            ' degree moves the dial but reports 0.
+            ' negative. A drag step under half a degree is carried into the next move.
             RaiseEvent ValueChanged(CInt(-deltaAngle))
         End If
         SetAngle(deg)
