@@ -22,7 +22,10 @@ Public Class Knob_Pan
         Static tPreviousRenderTime As Integer
         Static tPreviousAngle As Double
         tCount += 1
-        If tPreviousAngle = Angle Then Return
+        If tPreviousAngle = Angle Then
+            Me.StopAnimating()
+            Return
+        End If
         Dim tDelta As Double
         Dim tCurrentAngle = Angle
         tCurrentAngle = FixAngle(tCurrentAngle)
@@ -90,12 +93,14 @@ Public Class Knob_Pan
     End Sub
 
     ''' <summary>
-    ''' Mod keeps the dividend's sign, so 540 becomes 180 and 200 becomes -160.
+    ''' Mod keeps the dividend's sign, so 540 becomes 180, 200 becomes -160 and -200 becomes 160.
     ''' </summary>
     Public Function FixAngle(tAngle As Double) As Double
         tAngle = tAngle Mod 360
         If tAngle > 180 Then
             tAngle -= 360
+        ElseIf tAngle < -180 Then
+            tAngle += 360
         End If
         Return tAngle
     End Function
