@@ -198,7 +198,7 @@ Partial Public Class MainWindow
             End While
             Form1.Status.Content = "Loading Demo File"
             ReadData(Windows.Forms.Application.StartupPath + "\RXDemo.usbeerx")
-            Form1.Progress.Visibility = Windows.Visibility.Visible
+            Form1.Progress.Visibility = Windows.Visibility.Hidden
             Form1.Status.Content = "Ready"
             ClearNext = True
             DrawWaves()
@@ -386,7 +386,7 @@ Partial Public Class MainWindow
             End If
             Form1.Status.Content = "Ready"
             DelayMS(50)
-            Form1.Progress.Visibility = Windows.Visibility.Visible
+            Form1.Progress.Visibility = Windows.Visibility.Hidden
             NoWaitCursor()
         End If
 ExitSaveBetweenCursors:

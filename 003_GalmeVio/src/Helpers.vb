@@ -136,6 +136,7 @@ Partial Module Utils
         Form1.Progress.Value = 100
         Form1.Status.Content = "Ready"
         DelayMS(50)
+        Form1.Progress.Visibility = System.Windows.Visibility.Hidden
 
         ' The flag saved in the file counts for nothing: only the licence turns the pro features on.
         SavedVariable.ProFeaturesEnabled = ThouShaltNotStealOrAreDamnedToHellSweetDreams()

@@ -661,7 +661,7 @@ FrameError:
 
         Form1.Status.Content = "Ready"
         DelayMS(50)
-        Form1.Progress.Visibility = System.Windows.Visibility.Visible
+        Form1.Progress.Visibility = System.Windows.Visibility.Hidden
 FrameError:
     End Sub
 
