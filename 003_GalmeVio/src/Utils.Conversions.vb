@@ -662,7 +662,10 @@ FrameError:
         Form1.Status.Content = "Ready"
         DelayMS(50)
         Form1.Progress.Visibility = System.Windows.Visibility.Hidden
+        Exit Sub
 FrameError:
+        If fs IsNot Nothing Then fs.Close()
+        MsgBox("Unable to save file: " & Err.Description, MsgBoxStyle.Exclamation)
     End Sub
 
 End Module
