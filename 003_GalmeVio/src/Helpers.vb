@@ -118,8 +118,11 @@ Partial Module Utils
         Samples = SavedVariable.NumberOfSamples
         stream = New System.IO.FileStream(tmpfilename, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.None)
         formatter.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full
-        SavedVariable = DirectCast(formatter.Deserialize(stream), SavedVariableType)
-        stream.Close()
+        Try
+            SavedVariable = DirectCast(formatter.Deserialize(stream), SavedVariableType)
+        Finally
+            stream.Close()
+        End Try
         If SavedVariable.Search_AnalogCompare Is Nothing Then Call Init_Search()
         SavedVariable.NumberOfSamples = Samples
 
