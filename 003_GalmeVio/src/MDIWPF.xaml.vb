@@ -131,7 +131,7 @@ NoPPSave:
     End Sub
 
     Private Sub MenuPrint_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuPrint.Click
-        ' Any error while printing skips to the end without a message.
+        ' Any error while printing jumps to the end label, which reports it.
         On Error GoTo NoPPPrint
         If printDialog.ShowDialog = True Then
             ' cmdPrintForm_Click is called once per requested copy, each time with the ticket's
@@ -141,8 +141,10 @@ NoPPSave:
                 cmdPrintForm_Click(x.PageOrientation)
             Next
         End If
+        Exit Sub
 
 NoPPPrint:
+        MsgBox("Error Printing")
     End Sub
 
     Private Sub MenuCopy_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles MenuCopy.Click
