@@ -201,6 +201,8 @@ err:
 
         Exit Sub
 err:
+        If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
+        System.Windows.MessageBox.Show("The file could not be saved. " & Err.Description, "Save")
     End Sub
 
     ''' <summary>
@@ -252,6 +254,8 @@ err:
 
         Exit Sub
 err:
+        If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
+        System.Windows.MessageBox.Show("The file could not be saved. " & Err.Description, "Save")
     End Sub
 
 #Region "Save Bus Cursors"
@@ -603,6 +607,8 @@ err:
 
         Exit Sub
 err:
+        FileClose(1)
+        If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
     End Sub
 #End Region
 
