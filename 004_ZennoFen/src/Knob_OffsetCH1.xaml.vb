@@ -101,9 +101,11 @@ Partial Public Class Knob_OffsetCH1
         PART_Dial.RenderTransform = New RotateTransform(Angle, 0.0, 0.0)
     End Sub
     Public Function FixAngle(ByVal tAngle As Double) As Double
-        ' Mod keeps the sign of the input. Values above 180 shift down by 360, so 270 becomes -90.
+        ' Mod keeps the sign of the input. Values above 180 shift down by 360, so 270 becomes -90,
+        ' and values below -180 shift up, so -270 becomes 90.
         tAngle = tAngle Mod 360.0
         If tAngle > 180.0 Then tAngle -= 360.0
+        If tAngle < -180.0 Then tAngle += 360.0
         Return tAngle
     End Function
     Public Function CalculatePointerInDegrees(ByVal pt As System.Windows.Point) As Double

@@ -99,10 +99,11 @@ Public Class Knob_OffsetCH2
     End Sub
 
     Public Function FixAngle(ByVal tAngle As Double) As Double
-        ' Mod keeps the sign of the dividend, so 370 gives 10, 200 gives -160, and -200 stays
-        ' -200.
+        ' Mod keeps the sign of the dividend, so 370 gives 10, 200 gives -160, and -200 gives
+        ' 160.
         tAngle = tAngle Mod 360
         If tAngle > 180 Then tAngle -= 360
+        If tAngle < -180 Then tAngle += 360
         Return tAngle
 
     End Function

@@ -164,11 +164,13 @@ Partial Public Class Knob_OffsetSpectrum
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function FixAngle(tAngle As Double) As Double
-        ' Mod keeps the sign of tAngle, so only results above 180 are wrapped. For example, 350
-        ' gives -10 and 540 gives 180.
+        ' Mod keeps the sign of tAngle, so results above 180 and below -180 are wrapped. For
+        ' example, 350 gives -10, 540 gives 180 and -350 gives 10.
         tAngle = tAngle Mod 360
         If tAngle > 180 Then
             tAngle = tAngle - 360
+        ElseIf tAngle < -180 Then
+            tAngle = tAngle + 360
         End If
         Return tAngle
     End Function
