@@ -165,12 +165,14 @@ Public Class Knob_Pan
                 End If
             End If
         End If
+        ' Only whole degrees are applied; the remainder stays between OriginalAngle and the pointer.
+        tDegreeDelta = CInt(tDegreeDelta)
         tMouseAngle = FixAngle(Angle + tDegreeDelta)
         ' The reference moves with each step, so the next move reports only the new change.
         OriginalAngle = FixAngle(OriginalAngle + tDegreeDelta)
 
 
-        ' The sign is inverted and CInt rounds, so moves under half a degree report 0.
+        ' The sign is inverted; a move under half a degree is carried into the next one.
         If tDegreeDelta <> 0 Then RaiseEvent ValueChanged(CInt(-(tDegreeDelta)))
 
         SetAngle(tMouseAngle)
