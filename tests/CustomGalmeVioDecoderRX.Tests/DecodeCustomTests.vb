@@ -42,7 +42,7 @@ Public Class DecodeCustomTests
         Assert.True(Run.Wait(TimeSpan.FromSeconds(20)), "DecodeCustom did not end")
 
         Dim Entries As New List(Of String)
-        ' A decode that fails leaves its output open, so an empty file is not opened again.
+        ' A decode that fails early leaves its output empty.
         If New FileInfo(OutFile).Length = 0 Then Return Entries
         Using Reader As New BinaryReader(File.OpenRead(OutFile))
             While Reader.BaseStream.Position < Reader.BaseStream.Length
@@ -97,6 +97,9 @@ Public Class DecodeCustomTests
     <Fact>
     Public Sub MissingBitNumberEndsTheDecodeQuietly()
         Assert.Empty(Decode({0, 1, 0}, 1000000, "RISE"))
+        ' The output is closed, so the host can open it alone and delete it before the next decode.
+        Using New FileStream(TempFiles.Last(), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
     End Sub
 
     ' Each of these searches used to take a missing edge (-1) as sample -1 and scan again from 0 for ever.
