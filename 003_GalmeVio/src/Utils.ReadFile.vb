@@ -380,7 +380,7 @@ Partial Module Utils
                 SavedVariable.MarkerText(i) = tempstr
                 Input(1, tempstr)
                 Input(1, temp2)
-                temp2 += 256
+                temp2 += MARKER_TYPE_MARKER
                 SavedVariable.MarkerDirection(i) = temp2
                 Input(1, tempstr)
                 Input(1, tempflag)
