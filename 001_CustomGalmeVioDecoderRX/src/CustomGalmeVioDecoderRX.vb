@@ -307,9 +307,6 @@ Public Class CustomGalmeVioDecoderRX            'This class houses the main code
                     End If
                 Next
             End If
-            ' If an exception is raised earlier, this is skipped and the catch below reports
-            ' nothing.
-            CustomOutStream.Close()
 
         Catch ex As Exception
             'this exception block should have not errors under normal conditions
