@@ -118,6 +118,7 @@ Partial Module Utils
         Samples = SavedVariable.NumberOfSamples
         stream = New System.IO.FileStream(tmpfilename, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.None)
         formatter.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full
+        formatter.Binder = New SavedVariableBinder
         Try
             SavedVariable = DirectCast(formatter.Deserialize(stream), SavedVariableType)
         Finally

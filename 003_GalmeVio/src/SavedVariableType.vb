@@ -469,3 +469,18 @@ End Class
     Public PeriodColor As System.Drawing.Color
     Public WidthColor As System.Drawing.Color
 End Class
+
+''' <summary>
+''' Lets a capture file's header name only the types a capture keeps: SavedVariableType and the
+''' colours in it. ReadData and NewReadData read with it, so any other type in a file stops the
+''' read with a SerializationException instead of being built.
+''' </summary>
+Public Class SavedVariableBinder
+    Inherits System.Runtime.Serialization.SerializationBinder
+
+    Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+        If typeName = GetType(SavedVariableType).FullName Then Return GetType(SavedVariableType)
+        If typeName = GetType(System.Drawing.Color).FullName Then Return GetType(System.Drawing.Color)
+        Throw New System.Runtime.Serialization.SerializationException("A capture file holds no " & typeName & ".")
+    End Function
+End Class

@@ -53,6 +53,7 @@ Partial Module Utils
 		SaveSA = SavedVariable.SizeScrollValue
 
 		formatter.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Full
+		formatter.Binder = New SavedVariableBinder
 
 		Try
 			OldSavedVariable = DirectCast(formatter.Deserialize(stream), SavedVariableType)
