@@ -260,7 +260,7 @@ Partial Public Class ChannelSettings
 #Region "I2S Selection Changed/Value Conversion"
     ''' <summary>
     ''' Refills the I2S offset list to match the chosen word size, with one entry per bit, counting
-    ''' down from the word size to 1.
+    ''' down from the word size to 1, and selects the first entry, the word size itself.
     ''' </summary>
     Private Sub I2SBits_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles I2SBits.SelectionChanged
         ' The index follows the order of the word-size list as the case comments give it: 32, 24,
@@ -268,7 +268,6 @@ Partial Public Class ChannelSettings
         ' offset list as it was.
         Select Case I2SBits.SelectedIndex
             Case 0 '32 Bits
-                I2SOffest.SelectedIndex = 32
                 ' The list is cleared before it is refilled so that no entry from a longer word
                 ' remains. Afterwards entry i holds the word size minus i. For 24 bits, index 0 is
                 ' "24" and index 23 is "1", so the list always has exactly as many entries as the
@@ -308,8 +307,8 @@ Partial Public Class ChannelSettings
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "32"
             Case 1 '24 Bits
-                I2SOffest.SelectedIndex = 24
                 I2SOffest.Items.Clear()
                 ' Same layout as the 32-bit case, with 24 entries.
                 I2SOffest.Items.Add("24")
@@ -336,8 +335,8 @@ Partial Public Class ChannelSettings
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "24"
             Case 2 '16 Bits
-                I2SOffest.SelectedItem = 16
                 I2SOffest.Items.Clear()
                 ' Same layout with 16 entries, from "16" at index 0 down to "1" at index 15.
                 I2SOffest.Items.Add("16")
@@ -356,8 +355,8 @@ Partial Public Class ChannelSettings
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "16"
             Case 3 '12 Bits
-                I2SOffest.SelectedItem = 12
                 I2SOffest.Items.Clear()
                 I2SOffest.Items.Add("12")
                 I2SOffest.Items.Add("11")
@@ -371,8 +370,8 @@ Partial Public Class ChannelSettings
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "12"
             Case 4 '8 Bits
-                I2SOffest.SelectedItem = 8
                 I2SOffest.Items.Clear()
                 I2SOffest.Items.Add("8")
                 I2SOffest.Items.Add("7")
@@ -382,8 +381,8 @@ Partial Public Class ChannelSettings
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "8"
             Case 5 '6 Bits
-                I2SOffest.SelectedItem = 6
                 I2SOffest.Items.Clear()
                 ' Word sizes below 8 still get one offset per bit, so this list has 6 entries.
                 I2SOffest.Items.Add("6")
@@ -392,30 +391,31 @@ Partial Public Class ChannelSettings
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "6"
             Case 6 '4 Bits
-                I2SOffest.SelectedItem = 4
                 I2SOffest.Items.Clear()
                 I2SOffest.Items.Add("4")
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "4"
             Case 7 '3 Bits
-                I2SOffest.SelectedItem = 3
                 I2SOffest.Items.Clear()
                 I2SOffest.Items.Add("3")
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "3"
             Case 8 '2 Bits
-                I2SOffest.SelectedItem = 2
                 I2SOffest.Items.Clear()
                 ' The 2-bit word leaves two offsets, "2" at index 0 and "1" at index 1.
                 I2SOffest.Items.Add("2")
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "2"
             Case 9 '1 Bits
-                I2SOffest.SelectedItem = 1
                 I2SOffest.Items.Clear()
                 ' The 1-bit word leaves a single offset, "1", at index 0.
                 I2SOffest.Items.Add("1")
+                I2SOffest.SelectedItem = "1"
         End Select
     End Sub
 #End Region
