@@ -8,9 +8,14 @@ Partial Public Class ChannelSettings
     ''' Change the content of the SPI Bits comboBox for different Number of SPI Bits per frame.
     ''' </summary>
     Private Sub SPIBits_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles SPIBits.SelectionChanged
-        ' Items 8, 16, 24 and 32 are made visible before the Select, so a case that does not set
-        ' one of them leaves it shown. Cases 0 to 3 never set item 8, so it stays visible for
-        ' those frame sizes.
+        ' Items 3 to 8, 16, 24 and 32 are made visible before the Select, so a case that does not
+        ' set one of them leaves it shown, whatever an earlier selection hid. Cases 0 to 3 never
+        ' set items 3 to 8, so they stay visible for those frame sizes.
+        BitCountItem3.Visibility = Windows.Visibility.Visible
+        BitCountItem4.Visibility = Windows.Visibility.Visible
+        BitCountItem5.Visibility = Windows.Visibility.Visible
+        ChannelItem6.Visibility = Windows.Visibility.Visible
+        ChannelItem7.Visibility = Windows.Visibility.Visible
         ChannelItem8.Visibility = Windows.Visibility.Visible
         ChannelItem16.Visibility = Windows.Visibility.Visible
         ChannelItem24.Visibility = Windows.Visibility.Visible
@@ -20,8 +25,8 @@ Partial Public Class ChannelSettings
         ' the change. An index of -1, when nothing is selected, or one above 7 matches no case and
         ' only gets the reset above.
         Select Case SPIBits.SelectedIndex
-            ' Cases 0 to 3 set items 9 to 32 only. ChannelItem6, ChannelItem7 and the BitCountItem
-            ' entries keep whatever visibility an earlier selection gave them.
+            ' Cases 0 to 3 set items 9 to 32 only. The items below 9 stay as the reset above left
+            ' them.
             Case 0 'SPI: 32 Bits per Frame
                 ChannelItem9.Visibility = Windows.Visibility.Hidden
                 ChannelItem10.Visibility = Windows.Visibility.Hidden
@@ -125,7 +130,7 @@ Partial Public Class ChannelSettings
             ' Cases 4 to 7 also set items below 9, which the larger frame sizes leave alone.
             Case 4 'SPI: 4 Bits per Frame
                 ' In cases 4 and 5, BitCountItem5 is the only BitCountItem entry set, so
-                ' BitCountItem1 to BitCountItem4 keep their previous state.
+                ' BitCountItem1 to BitCountItem4 stay visible.
                 BitCountItem5.Visibility = Windows.Visibility.Visible
                 ChannelItem6.Visibility = Windows.Visibility.Hidden
                 ChannelItem7.Visibility = Windows.Visibility.Hidden
@@ -184,8 +189,8 @@ Partial Public Class ChannelSettings
                 ChannelItem31.Visibility = Windows.Visibility.Visible
                 ChannelItem32.Visibility = Windows.Visibility.Hidden
             Case 6 'SPI: 2 Bits per Frame
-                ' This is the only case that hides BitCountItem3 to BitCountItem5. A later switch
-                ' to cases 0 to 5 does not show BitCountItem3 or BitCountItem4 again.
+                ' This is the only case that hides BitCountItem3 to BitCountItem5. The reset above
+                ' shows them again when another size is chosen.
                 BitCountItem2.Visibility = Windows.Visibility.Visible
                 BitCountItem3.Visibility = Windows.Visibility.Hidden
                 BitCountItem4.Visibility = Windows.Visibility.Hidden
@@ -218,8 +223,7 @@ Partial Public Class ChannelSettings
                 ChannelItem31.Visibility = Windows.Visibility.Hidden
                 ChannelItem32.Visibility = Windows.Visibility.Hidden
             ' The 1-bit frame is the only case that makes every item visible, including
-            ' BitCountItem1, which no other case sets. Choosing it undoes any hiding left behind
-            ' by the other sizes.
+            ' BitCountItem1, which no other case sets.
             Case 7 'SPI: 1 Bit per Frame
                 BitCountItem1.Visibility = Windows.Visibility.Visible
                 BitCountItem2.Visibility = Windows.Visibility.Visible
