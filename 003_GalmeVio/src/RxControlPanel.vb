@@ -734,6 +734,8 @@ Module RxControlPanel
         Dim XTimeEnd As Integer
         Dim YQualFrom As Integer
         Dim YQualTo As Integer
+        Dim YTimeStart As Integer
+        Dim YTimeEnd As Integer
         Dim Cmd As Integer
         Cmd = 0
         ' Register 12 selects how X and Y combine: &H1 X, &H2 Y, &H4 X or Y, &H8 X and Y, &H10 X
@@ -822,7 +824,8 @@ Module RxControlPanel
         ' write Y
         Cmd = 0
         ' The Y registers mirror the X layout 24 higher: 37 enables, 38 digital edge, 39 analog
-        ' edge, 40 level, 44..49 digital qualifier, 50..52 analog qualifier.
+        ' edge, 40 level, 44..49 digital qualifier, 50..52 analog qualifier, 53..60 time
+        ' qualifier.
         If SavedVariable.TrigY_DigitalEdgeEnabled Then Cmd = Cmd Or &H1
         If SavedVariable.TrigY_AnalogEdgeEnabled Then Cmd = Cmd Or &H2
         If SavedVariable.TrigY_QualifyDigitalEnabled Then Cmd = Cmd Or &H4
@@ -865,6 +868,20 @@ Module RxControlPanel
         YQualTo = SavedVariable.TrigY_DigitalQualifierChannelMask And SavedVariable.TrigY_DigitalQualifierTo
         WriteRXReg(48, (YQualTo >> 8) And &HFF)
         WriteRXReg(48 + 1, (YQualTo >> 0) And &HFF)
+
+        'time from
+        YTimeStart = SavedVariable.TrigY_TimeQualifierStart
+        WriteRXReg(53, (YTimeStart >> 24) And &HFF)
+        WriteRXReg(53 + 1, (YTimeStart >> 16) And &HFF)
+        WriteRXReg(53 + 2, (YTimeStart >> 8) And &HFF)
+        WriteRXReg(53 + 3, (YTimeStart >> 0) And &HFF)
+
+        'time to
+        YTimeEnd = SavedVariable.TrigY_TimeQualifierEnd
+        WriteRXReg(57, (YTimeEnd >> 24) And &HFF)
+        WriteRXReg(57 + 1, (YTimeEnd >> 16) And &HFF)
+        WriteRXReg(57 + 2, (YTimeEnd >> 8) And &HFF)
+        WriteRXReg(57 + 3, (YTimeEnd >> 0) And &HFF)
 
     End Sub
 
