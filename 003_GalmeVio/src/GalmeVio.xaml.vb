@@ -389,7 +389,13 @@ Partial Public Class MainWindow
             Form1.Progress.Visibility = Windows.Visibility.Hidden
             NoWaitCursor()
         End If
+        Exit Sub
 ExitSaveBetweenCursors:
+        If FileStreamVariable IsNot Nothing Then FileStreamVariable.Close()
+        Form1.Status.Content = "Ready"
+        Form1.Progress.Visibility = Windows.Visibility.Hidden
+        NoWaitCursor()
+        MsgBox("Unable to save file: " & Err.Description, MsgBoxStyle.Exclamation)
     End Sub
 
     Private Sub DeleteStickyNoteMenu_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles DeleteStickyNoteMenu.Click
