@@ -548,8 +548,7 @@ CheckNext: 'now look for nearest edge by scanning right and left by one sample u
 
     Sub WriteBetweenData(ByVal Filename As String)
 
-        ' Any error jumps to the end without a message, leaving the status and progress as they
-        ' were.
+        ' Any error jumps to FrameError, which closes the stream and reports the failure.
         On Error GoTo FrameError
 
         Dim SFilename As String = DefaultDataPath & "TMP021169.BIN"
@@ -600,7 +599,10 @@ CheckNext: 'now look for nearest edge by scanning right and left by one sample u
         Form1.Status.Content = "Ready"
         DelayMS(50)
         Form1.Progress.Visibility = System.Windows.Visibility.Visible
+        Exit Sub
 FrameError:
+        If fs IsNot Nothing Then fs.Close()
+        MsgBox("Unable to save file: " & Err.Description, MsgBoxStyle.Exclamation)
     End Sub
     Function ObjectCopy(ByVal obj As Object) As Object
 
