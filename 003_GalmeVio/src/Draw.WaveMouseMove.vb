@@ -386,12 +386,12 @@ Partial Module Draw
 
 					SetBrushes(ptextBrush, ptextBrush, 1)
 
-					DrawInstaMeasureTextWave(index, RxControlPanel.GetLevelStr(sampfft) & ssampfft, x + 10, SpectrumPointToYPixel(index, pixel) - 24, 12, Brushes.White)
+					DrawInstaMeasureTextWave(index, RxControlPanel.GetLevelStr(sampfft) & ssampfft, x + 10, SpectrumPointToYPixel(index, pixel) - 24, 12, ptextBrush)
 
 					Dim freq As Single
 					freq = GetFrequencyFromIndex(index, x)
 
-					DrawInstaMeasureTextWave(index, RxControlPanel.GetFreqStr(freq), x + 10, SpectrumPointToYPixel(index, pixel) - 12, 12, Brushes.White)
+					DrawInstaMeasureTextWave(index, RxControlPanel.GetFreqStr(freq), x + 10, SpectrumPointToYPixel(index, pixel) - 12, 12, ptextBrush)
 
 					FinishDrawingInstaMeasureWave(index, 1, Nothing)
 				ElseIf Globals.SavedVariable.BusType(index) = 100 Then
