@@ -624,6 +624,7 @@ Partial Module Draw
     WaveImage.VerticalAlignment = System.Windows.VerticalAlignment.Top
     WaveImage.Source = GlobalwriteableBitmap
 
+    WaveImage.Opacity = opacity
     WaveImage.Effect = effect
     WaveImage.Margin = New Thickness(0, 0, 0, 0)
     WaveImage.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
@@ -653,6 +654,7 @@ Partial Module Draw
     WaveImage = New System.Windows.Controls.Image
     WaveImage.Source = GlobalwriteableBitmap
 
+    WaveImage.Opacity = opacity
     WaveImage.Effect = effect
 
     WaveGraphControl(Wave).SnapsToDevicePixels = True
