@@ -404,6 +404,7 @@ err:
 err:
         FileClose(1)
         If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
+        System.Windows.MessageBox.Show("The file could not be saved. " & Err.Description, "Save")
     End Sub
 #End Region
 
@@ -609,6 +610,7 @@ err:
 err:
         FileClose(1)
         If Not (SavedCursor Is Nothing) Then System.Windows.Forms.Cursor.Current = SavedCursor
+        System.Windows.MessageBox.Show("The file could not be saved. " & Err.Description, "Save")
     End Sub
 #End Region
 
